@@ -1,0 +1,53 @@
+''' <summary>
+''' Sets the camera's SaveTo property to the value given in the constructor.
+''' </summary>
+Public Class SaveSettingCommand
+    Inherits Command
+    Dim saveTo As EDSDKTypes.EdsSaveTo
+
+    Public Sub New(ByVal model As CameraModel, ByVal saveTo As EDSDKTypes.EdsSaveTo)
+        MyBase.New(model)
+        Me.saveTo = saveTo
+    End Sub
+
+    Public Overrides Function execute() As Boolean
+        Dim err = 0
+        Dim needRelease As Boolean = False
+
+
+        ' On legacy cameras the write is wrapped in status command 0 and, only if that succeeded,
+        ' status command 1.
+        If (model.isLegacy()) Then
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
+                needRelease = True
+            End If
+        End If
+
+        'Set where pictures are saved.
+        If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
+            Dim ptrSaveTo As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Runtime.InteropServices.Marshal.SizeOf(saveTo))
+            Runtime.InteropServices.Marshal.StructureToPtr(saveTo, ptrSaveTo, False)
+            err = EDSDK.EdsSetPropertyData(model.getCameraObject(), EDSDKTypes.PropID.kEdsPropID_SaveTo, 0, Runtime.InteropServices.Marshal.SizeOf(saveTo), saveTo)
+
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptrSaveTo)
+        End If
+
+        If (needRelease) Then
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+
+        End If
+
+        If (err <> 0) Then
+            'send error to model
+            If (err = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY) Then
+                model.notifyObservers(commandName.warn, err)
+                System.Threading.Thread.Sleep(500)
+                Return False
+            Else
+                model.notifyObservers(commandName.errr, err)
+            End If
+        End If
+        Return True
+    End Function
+End Class
