@@ -20,6 +20,30 @@ Partial Public Class frmResumen
         frmPrincipal.retProgramaZerene = pZereneActivo
     End Sub
 
+    ''' <summary>
+    ''' Puts the window back to the state of a new run, before btEnviar fills and shows it.
+    ''' </summary>
+    Public Sub Inicializar()
+        btFiltros.Checked = False
+        btFiltros.Enabled = False
+        ListaFotos.Items.Clear()
+        ListaApilados.Items.Clear()
+        If Not IsNothing(Imagen.Image) Then Imagen.Image.Dispose()
+        Imagen.Image = Nothing
+        nomFotoActual = ""
+        numApilado = 0
+        lbResumen.Text = ""
+        edResumen.Text = ""
+        RectRecorte = Nothing
+        RectRecorteAntes = Nothing
+        RealizarRecorte = False
+        VisualizaRecorte = False
+        btRecortarAntes.Checked = False
+        bAplicarFiltros = False
+        mCancelar = False
+        btSalir.Text = frmPrincipal.RM.GetString("String189")
+    End Sub
+
 
 #End Region
 
@@ -30,6 +54,14 @@ Partial Public Class frmResumen
     End Sub
 
     Private Sub ListaApilados_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles ListaApilados.SelectedIndexChanged
+    End Sub
+
+    Private Sub ListaFotos_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles ListaFotos.MouseUp
+        If ListaFotos.SelectedItems.Count = 0 Then Exit Sub
+        Dim Foto As String = frmPrincipal.cfg.PathFotos & "\" & ListaFotos.SelectedItems(0).Text
+        PresentaFotoAjustada(Foto)
+        lbEstado.Text = RM.GetString("String31") & " " & Foto
+        lbEstado.Refresh()
     End Sub
 
     Private Sub ListaApilados_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles ListaApilados.MouseUp
@@ -492,6 +524,42 @@ Partial Public Class frmResumen
     ''' <summary>
     ''' This only repaints; no filter is run again.
     ''' </summary>
+    ''' <summary>
+    ''' Checked, the filter panel takes the place of the stacking panel and the shown stack is drawn
+    ''' with the filters; the grid and the crop selection work only then.
+    ''' </summary>
+    Private Sub btFiltros_CheckedChanged(sender As Object, e As System.EventArgs) Handles btFiltros.CheckedChanged
+        gbFiltros.Visible = btFiltros.Checked
+        gbApilamiento.Visible = Not btFiltros.Checked
+        If btFiltros.Checked And numApilado > 0 Then AplicarFiltros()
+        Imagen.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Every filter back to none, and the stack drawn again without them.
+    ''' </summary>
+    Private Sub btReset_Click(sender As Object, e As System.EventArgs) Handles btReset.Click
+        Brillo.Value = 0
+        edBrillo.Text = "0"
+        Contraste.Value = 0
+        edContraste.Text = "0"
+        Rojo.Value = 0
+        edRojo.Text = "0"
+        Verde.Value = 0
+        edVerde.Text = "0"
+        Azul.Value = 0
+        edAzul.Text = "0"
+        Enfocar.Value = 0
+        edEnfocar.Text = "0"
+        btBrilloContraste.Checked = False
+        btEquilibrioDeColor.Checked = False
+        btEnfocar.Checked = False
+        btRecortar.Checked = False
+        RealizarRecorte = False
+        RectRecorte = Nothing
+        AplicarFiltros()
+    End Sub
+
     Private Sub btCuadricula_CheckedChanged(sender As Object, e As System.EventArgs) Handles btCuadricula.CheckedChanged
         Imagen.Refresh()
 

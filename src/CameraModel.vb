@@ -1,0 +1,63 @@
+''' <summary>
+''' Holds the camera handle and the last values and allowed values read from it.
+''' </summary>
+Public Class CameraModel
+    Inherits Observable
+
+    Private camera As IntPtr
+    Private propertiesUInt32 As New Hashtable
+    Private propertiesString As New Hashtable
+    Private propertiesDesc As New Hashtable
+
+    ''' <summary>
+    ''' Number of the next photo. It starts at the configured next number and goes up by one for
+    ''' each downloaded photo that is not a preview.
+    ''' </summary>
+    Public numFoto As Integer
+
+    Public Sub New(ByVal camera As IntPtr)
+        Me.camera = camera
+        numFoto = frmPrincipal.cfg.NumFoto
+    End Sub
+
+    Public Function getCameraObject() As IntPtr
+        Return camera
+    End Function
+
+    Public Overridable Function isLegacy() As Boolean
+        Return False
+    End Function
+
+    Public Sub setPropertyUInt32(ByVal propertyID As Integer, ByVal value As Integer)
+        SyncLock propertiesUInt32
+            propertiesUInt32(propertyID) = value
+        End SyncLock
+    End Sub
+
+    Public Function getPropertyUInt32(ByVal propertyID As Integer) As Integer
+        SyncLock propertiesUInt32
+            If propertiesUInt32.ContainsKey(propertyID) Then Return propertiesUInt32(propertyID)
+        End SyncLock
+        Return -1
+    End Function
+
+    Public Sub setPropertyString(ByVal propertyID As Integer, ByVal value As String)
+        SyncLock propertiesString
+            propertiesString(propertyID) = value
+        End SyncLock
+    End Sub
+
+    Public Sub setPropertyDesc(ByVal propertyID As Integer, ByVal desc As EDSDKTypes.EdsPropertyDesc)
+        SyncLock propertiesDesc
+            propertiesDesc(propertyID) = desc
+        End SyncLock
+    End Sub
+
+    Public Function getPropertyDesc(ByVal propertyID As Integer) As EDSDKTypes.EdsPropertyDesc
+        SyncLock propertiesDesc
+            If propertiesDesc.ContainsKey(propertyID) Then Return propertiesDesc(propertyID)
+        End SyncLock
+        Return New EDSDKTypes.EdsPropertyDesc
+    End Function
+
+End Class
