@@ -321,7 +321,7 @@ Partial Public Class frmPrincipal
                 ''la version anterior (a la siguiente línea), esta dando errores de 'out of memory' en redimensionados agresivos de la ventana
                 ''    no se debe a desbordamiento de memoria, seguramente se deban a exceder el tiempo de espera...
 
-                ImagenOriginal.Image = New Bitmap(nomFotoActual)
+                ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(nomFotoActual)))
 
                 Imagen.Image = Nothing
                 Dim nuevoAnchoVentana As Integer = Me.Width - 441

@@ -70,6 +70,14 @@ Partial Public Class frmPrincipal
             ' Realizo las capturas con los desplazamientos
             For f As Integer = 1 To numFram
                 If mCancelar Then Exit Sub
+                ' Fotografía del fotograma, con la espera de la exposición (y del espejo)
+                If btFotografia.Checked Then
+                    PausaMS(400)
+                    If mCancelar Then Exit Sub
+                    controller.actionPerformed("takepicture", IIf(btBloqueoEspejo.Checked, 1, 0))
+                    PausaMS(600 + tiempoExposicion + IIf(btBloqueoEspejo.Checked, 2000, 0))
+                    If mCancelar Then Exit Sub
+                End If
                 LedVerde.Hide() : LedRojo.Show()
                 ' DoEvents lets queued clicks run, so mCancelar can change between frames. A
                 ' cancel leaves the method before stacking and before the summary is shown.
@@ -680,7 +688,7 @@ Partial Public Class frmPrincipal
                 System.Windows.Forms.Application.DoEvents()
 
                 Try
-                    ImagenOriginal.Image = New Bitmap(fichUltimoApilado)
+                    ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(fichUltimoApilado)))
 
                     Dim WidthMonitor, HeightMonitor As Integer
 
@@ -715,8 +723,8 @@ Partial Public Class frmPrincipal
                     grfPV.FillRectangle(New SolidBrush(System.Drawing.Color.Black), 0, 0, WidthMonitor, HeightMonitor)
                     grfPV.DrawImage(ImagenOriginal.Image, posX, posY, anchoImg, altoImg)
                     grfPV.Dispose()
-                    ' Disposing the loaded bitmap releases the lock GDI+ keeps on the stacked
-                    ' file. Only the black-backed copy in Imagen is used afterwards.
+                    ' Disposing the loaded bitmap frees its memory. Only the black-backed copy in
+                    ' Imagen is used afterwards.
                     ImagenOriginal.Image.Dispose()
 
                     nomFotoActual = fichUltimoApilado

@@ -29,7 +29,7 @@ Partial Public Class frmPrincipal
 
     Public Sub PresentaFotoAjustada(ByVal fichImagen As String)
         Try
-            ImagenOriginal.Image = New Bitmap(fichImagen)
+            ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(fichImagen)))
 
             Dim anchoMax As Integer = Me.Width - 441
             Dim altoMax As Integer = Me.Height - 106
@@ -72,8 +72,7 @@ Partial Public Class frmPrincipal
             g.DrawImage(ImagenOriginal.Image, offsetX, offsetY, anchoReal, altoReal)
 
             g.Dispose()
-            ' Imagen keeps its own redrawn bitmap, so the full-size image can go. Disposing it
-            ' also releases the file lock that New Bitmap(file) holds.
+            ' Imagen keeps its own redrawn bitmap, so the full-size image can go.
             ImagenOriginal.Image.Dispose()
             nomFotoActual = fichImagen
         Catch ex As Exception
@@ -158,7 +157,9 @@ Partial Public Class frmPrincipal
         eps.Param(0) = New System.Drawing.Imaging.EncoderParameter( _
             System.Drawing.Imaging.Encoder.Quality, compression)
         Dim ici As System.Drawing.Imaging.ImageCodecInfo = GetEncoderInfo("image/jpeg")
-        image.Save(fileName, ici, eps)
+        Using fichero As IO.Stream = IO.File.Create(fileName)
+            image.Save(fichero, ici, eps)
+        End Using
     End Sub
 
 #End Region

@@ -205,7 +205,9 @@ Partial Public Class frmResumen
             image.RotateFlip(RotateFlipType.Rotate180FlipX)
         End If
 
-        image.Save(fileName, myImageCodecInfo, encoderParams)
+        Using fichero As IO.Stream = IO.File.Create(fileName)
+            image.Save(fichero, myImageCodecInfo, encoderParams)
+        End Using
     End Sub
 #End Region
 

@@ -109,7 +109,7 @@ Partial Public Class frmResumen
             ' The photo is reloaded from disk on every resize, but only when one is already shown
             ' and the window is not minimized.
             If Not IsNothing(ImagenOriginal.Image) And Not (nomFotoActual = "") And Me.WindowState <> FormWindowState.Minimized Then
-                ImagenOriginal.Image = New System.Drawing.Bitmap(nomFotoActual)
+                ImagenOriginal.Image = New System.Drawing.Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(nomFotoActual)))
                 Imagen.Image = Nothing
                 PresentaFotoAjustada(nomFotoActual)
             End If

@@ -158,7 +158,7 @@ Partial Public Class frmResumen
         Try
             'Variables de escala de la imagen
             'Puede ser más pequeña y desplazamientos
-            ImagenOriginal.Image = Image.FromFile(frmPrincipal.cfg.PathFotos & "\" & ListaApilados.Items(numApilado - 1).Text)
+            ImagenOriginal.Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(frmPrincipal.cfg.PathFotos & "\" & ListaApilados.Items(numApilado - 1).Text)))
             'Cargamos la foto de la lista para no sobrecargar al aplicar efectos
             If (ImagenOriginal.Image.Width > Ancho Or ImagenOriginal.Image.Height > Alto) And Ancho > 0 And Alto > 0 Then
                 'Se hace Máximo ajuste en altura o en anchura

@@ -32,7 +32,7 @@ Partial Public Class frmResumen
         Dim Ancho As Integer
         Dim Alto As Integer
         Try
-            ImagenOriginal.Image = New Bitmap(fichImagen)
+            ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(fichImagen)))
             Ancho = Me.Width - 441
             Alto = Me.Height - 106
 
@@ -76,8 +76,7 @@ Partial Public Class frmResumen
             g2.FillRectangle(New SolidBrush(Color.Black), 0, 0, Ancho, Alto)
             g2.DrawImage(ImagenOriginal.Image, X, Y, AnchoAux, AltoAux)
             g2.Dispose()
-            ' The source bitmap is only needed for drawing. Disposing it releases the file that
-            ' the Bitmap constructor keeps open.
+            ' The source bitmap is only needed for drawing.
             ImagenOriginal.Image.Dispose()
             ' The current name only changes after the photo was drawn without error.
             nomFotoActual = fichImagen
@@ -170,7 +169,7 @@ Partial Public Class frmResumen
             Try
                 If btPrevisualizarRecorte.Checked Then
                     VisualizaRecorte = True
-                    ImagenOriginal.Image = New Bitmap(nomFotoActual)
+                    ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(nomFotoActual)))
                     Dim Ancho As Integer
                     Dim Alto As Integer
                     Ancho = Me.Width - 441
