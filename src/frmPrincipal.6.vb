@@ -24,7 +24,7 @@ Partial Public Class frmPrincipal
         If dbPosIni < TotalImp Then
             returnMsg = MoverMotor((dbPosAnt - dbPosIni), 2)
         ElseIf dbPosIni > TotalImp Then
-            returnMsg = MoverMotor((TotalImp - dbPosIni), 1)
+            returnMsg = MoverMotor((dbPosIni - TotalImp), 1)
         End If
         ' Also true when no move was needed, because returnMsg starts at 1; the spin boxes and
         ' dbPosAnt are updated only in this case.

@@ -11,10 +11,11 @@
 '   Zerene:    <launchcmd hasta com.zerenesystems.stacker.gui.MainFrame> -noSplashScreen
 '              -exitOnBatchScriptCompletion -runMinimized -batchScript "<temp>ZereneStacker.xml" "<carpeta>"
 '              (la salida es OutputImagesDesignatedFolder + separador + OutputImageNaming.Template + ".jpg")
-' El papel se reconoce por la forma de los argumentos; si el ejecutable se llama HeliconFocus o
-' CombineZP, la forma tiene que ser la suya. Las rutas llegan con "\" (bajo Mono con
-' MONO_IOMAP=all); por eso las imágenes se leen y escriben siempre por flujos gestionados
-' (File.OpenRead / File.Create), nunca con rutas pasadas a System.Drawing.
+' El papel se reconoce por la clase de Zerene en los argumentos, si no por el nombre del
+' ejecutable (HeliconFocus o CombineZP) y, para Apilador.exe, por la forma (-save: es Helicon).
+' Las rutas llegan con "\" (bajo Mono con MONO_IOMAP=all); por eso las imágenes se leen y
+' escriben siempre por flujos gestionados (File.OpenRead / File.Create), nunca con rutas pasadas
+' a System.Drawing.
 ' Códigos de salida: 0 bien; 1 fallo al apilar (carpeta vacía o ilegible, imagen dañada...);
 ' 2 línea de órdenes no válida. En los dos últimos casos no se escribe ninguna salida.
 Option Strict On
@@ -95,24 +96,15 @@ Module Apilador
         If args.Length = 0 Then Throw New ErrorLinea("no hay argumentos")
         Dim limpios = args.Select(AddressOf QuitarComillas).ToArray()
 
-        Dim ord As Orden
+        ' Con la clase de Zerene es Zerene (lo de antes son opciones del lanzador; en el Zerene
+        ' real, las de Java). Si no, manda el nombre del ejecutable, y para Apilador.exe la forma.
         Dim posClase = Array.IndexOf(limpios, ClaseZerene)
-        If posClase >= 0 Then
-            ' Lo que va antes de la clase son opciones del lanzador (en el Zerene real, las de Java).
-            ord = InterpretarZerene(limpios.Skip(posClase + 1).ToArray())
-        ElseIf limpios.Any(Function(a) a.StartsWith("-save:", StringComparison.OrdinalIgnoreCase)) Then
-            ord = InterpretarHelicon(limpios)
-        Else
-            ord = InterpretarCombineZP(limpios)
-        End If
-
-        ' Si el ejecutable lleva el nombre de uno de los programas, la forma tiene que ser la suya.
+        If posClase >= 0 Then Return InterpretarZerene(limpios.Skip(posClase + 1).ToArray())
         Dim nombreExe = Path.GetFileNameWithoutExtension(Assembly.GetEntryAssembly().Location)
-        If (String.Equals(nombreExe, "HeliconFocus", StringComparison.OrdinalIgnoreCase) AndAlso ord.Programa <> Programa.Helicon) OrElse
-           (String.Equals(nombreExe, "CombineZP", StringComparison.OrdinalIgnoreCase) AndAlso ord.Programa <> Programa.CombineZP) Then
-            Throw New ErrorLinea("se ejecuta como " & nombreExe & " pero los argumentos son de " & ord.Programa.ToString())
-        End If
-        Return ord
+        If String.Equals(nombreExe, "HeliconFocus", StringComparison.OrdinalIgnoreCase) Then Return InterpretarHelicon(limpios)
+        If String.Equals(nombreExe, "CombineZP", StringComparison.OrdinalIgnoreCase) Then Return InterpretarCombineZP(limpios)
+        If limpios.Any(Function(a) a.StartsWith("-save:", StringComparison.OrdinalIgnoreCase)) Then Return InterpretarHelicon(limpios)
+        Return InterpretarCombineZP(limpios)
     End Function
 
     ' "<carpeta>" -silent -mp:N -rp:N -sp:N -save:"<salida>" -j:12
@@ -142,6 +134,7 @@ Module Apilador
             End If
         Next
         If String.IsNullOrEmpty(ord.Carpeta) Then Throw New ErrorLinea("falta la carpeta de fotogramas")
+        If ord.Salida Is Nothing Then Throw New ErrorLinea("falta -save:")
         Return ord
     End Function
 
@@ -265,7 +258,12 @@ Module Apilador
         Dim resultado As Byte() = Nothing
         Dim mejor As Single() = Nothing
         For Each foto In fotogramas
-            Dim pixeles = LeerFotograma(foto, ancho, alto)
+            Dim pixeles As Byte()
+            Try
+                pixeles = LeerFotograma(foto, ancho, alto)
+            Catch ex As Exception
+                Throw New IOException("no se pudo leer el fotograma " & foto & ": " & ex.Message, ex)
+            End Try
             If resultado Is Nothing Then
                 resultado = pixeles
                 mejor = MedirNitidez(pixeles, ancho, alto, radio)

@@ -1,0 +1,138 @@
+Imports Macrofotografia
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' The camera through the camera stand-in: connect (3), settings (4), preview (5), photo (6) and
+''' live view (7).
+''' </summary>
+Public Class CamaraTests
+
+    Private Shared Function Conectada(ByVal carpeta As String) As frmPrincipal
+        Dim f As frmPrincipal = Principal(carpeta)
+        Llamar(f, "btConectarCamara_Click")
+        Esperar(Function() f.TvCmb.Text <> "" And f.Temperatura.Text <> "")
+        Return f
+    End Function
+
+    Private Shared Function ValorEnCamara(ByVal propiedad As Integer) As Integer
+        Dim buffer As IntPtr = Marshal.AllocHGlobal(4)
+        EDSDK.EdsGetPropertyData(frmPrincipal.model.getCameraObject(), propiedad, 0, 4, buffer)
+        Dim valor As Integer = Marshal.ReadInt32(buffer)
+        Marshal.FreeHGlobal(buffer)
+        Return valor
+    End Function
+
+    <Fact>
+    Public Sub ConectarLlenaLosCombosYDesconectarLosVacia()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      Dim modoAE As ComboBox = CType(Campo(f, "AEModeCmb"), ComboBox)
+                      Assert.Equal("Canon EOS (simulada)", f.edCamara.Text)
+                      Assert.Equal(New Object() {"P", "Tv", "Av", "M"}, modoAE.Items.Cast(Of Object).ToArray())
+                      Assert.Equal("P", modoAE.Text)
+                      Assert.Equal(5, f.TvCmb.Items.Count)
+                      Assert.Equal("1/60", f.TvCmb.Text)
+                      Assert.Equal("8", f.AvCmb.Text)
+                      Assert.Equal("100", f.ISOSpeedCmb.Text)
+                      Assert.Equal("Evaluativa", f.MeteringModeCmb.Text)
+                      Assert.Equal("+1", f.ExposureCompCmb.Items(4))
+                      Assert.Equal("JPEG grande fina", f.ImageQualityCmb.Text)
+                      Assert.Equal("Automático", f.Balance.Text)
+                      Assert.Equal("5200 K", f.Temperatura.Text)
+                      Assert.Equal(f.RM.GetString("String38") & " 80%", f.InfoTextBox.Text)
+                      Assert.Equal(f.RM.GetString("String39"), f.btConectarCamara.Text)
+                      Assert.True(f.TakeBtn.Enabled And f.btFoto.Enabled And f.btLiveView.Enabled)
+
+                      Llamar(f, "btConectarCamara_Click")
+                      Assert.Empty(f.TvCmb.Items)
+                      Assert.Equal("", f.edCamara.Text)
+                      Assert.Equal(f.RM.GetString("String33"), f.btConectarCamara.Text)
+                      Assert.Equal(f.RM.GetString("String34"), f.InfoTextBox.Text)
+                      Assert.False(f.TakeBtn.Enabled Or f.btFoto.Enabled)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SinCamaraAvisa()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("camara"))
+                      EDSDK.SinCamara = True
+                      Llamar(f, "btConectarCamara_Click")
+                      Assert.Equal(f.RM.GetString("String35"), f.InfoTextBox.Text)
+                      Assert.Null(frmPrincipal.controller)
+                      Assert.False(f.TakeBtn.Enabled)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ElComboCambiaLaCamaraYSigueSusCambios()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      f.TvCmb.SelectedIndex = 0
+                      Llamar(f, "TvCmb_SelectionChangeCommitted", f.TvCmb, EventArgs.Empty)
+                      Esperar(Function() ValorEnCamara(1030) = &H38)
+                      ' La cámara cambia por su cuenta (rueda de la cámara): el combo la sigue
+                      EDSDK.EdsSetPropertyData(frmPrincipal.model.getCameraObject(), 1030, 0, 4, &H78)
+                      Esperar(Function() f.TvCmb.Text = "1/250")
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnaOrdenConLaCamaraOcupadaSeRepite()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      EDSDK.Ocupada = 2
+                      f.AvCmb.SelectedIndex = 5
+                      Llamar(f, "AvCmb_SelectionChangeCommitted", f.AvCmb, EventArgs.Empty)
+                      Esperar(Function() f.AvCmb.Text = "16" And ValorEnCamara(1029) = &H48)
+                      Assert.Equal(0, EDSDK.Ocupada)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LaFotoPreviaSeMuestraSinGastarNumero()
+        EnVentana(Sub()
+                      Dim carpeta As String = CarpetaNueva("camara")
+                      Dim f As frmPrincipal = Conectada(carpeta)
+                      Dim previa As String = Path.GetTempPath() & "MacroTmp" & frmPrincipal.numFotoPrevia & ".jpg"
+                      Llamar(f, "TakeBtn_Click")
+                      Esperar(Function() f.nomFotoActual = previa)
+                      Assert.Equal(New Size(2000, 1500), LeerFoto(previa).Size)
+                      Assert.Equal(New Size(f.Width - 441, f.Height - 106), f.Imagen.Image.Size)
+                      Assert.Equal(1, frmPrincipal.model.numFoto)
+                      Assert.Empty(Directory.GetFiles(carpeta))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LaFotoSeGuardaConSuNumeroYSeMuestra()
+        EnVentana(Sub()
+                      Dim carpeta As String = CarpetaNueva("camara")
+                      Dim f As frmPrincipal = Conectada(carpeta)
+                      Llamar(f, "btFoto_Click")
+                      Dim foto As String = Path.Combine(carpeta, "Image_000001.jpg")
+                      Esperar(Function() f.nomFotoActual = carpeta & "\Image_000001.jpg")
+                      Assert.Equal(New Size(2000, 1500), LeerFoto(foto).Size)
+                      Assert.Equal(2, frmPrincipal.model.numFoto)
+                      Assert.EndsWith("Image_000001.jpg", f.lbEstado.Text)
+                      Assert.NotNull(f.Imagen.Image)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub VisorEnDirecto()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      f.btLiveView.Checked = True
+                      Esperar(Function() f.Imagen.Image IsNot Nothing)
+                      Assert.True(f.LiveViewRunning)
+                      Assert.Equal(2, ValorEnCamara(1280) And 2)
+                      f.btLiveView.Checked = False
+                      Assert.False(f.LiveViewRunning)
+                      Assert.Null(f.Imagen.Image)
+                      Assert.Equal(0, ValorEnCamara(1280) And 2)
+                      Esperar(Function() Not CType(Campo(f, "LVThread"), Threading.Thread).IsAlive)
+                  End Sub)
+    End Sub
+
+End Class
