@@ -179,6 +179,26 @@ Public Module Apoyo
     End Function
 
     ''' <summary>
+    ''' Runs the work answering each message box the program shows with the given button.
+    ''' </summary>
+    Public Sub ResponderMensajes(ByVal respuesta As DialogResult, ByVal accion As Action)
+        Dim reloj As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler reloj.Tick, Sub()
+                                   For Each ventana As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                       If ventana.GetType().Name = "MessageBoxForm" Then
+                                           ventana.Controls.OfType(Of Button).First(Function(b) b.Text = respuesta.ToString()).PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+        Finally
+            reloj.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Closes every dialog of the form as soon as it shows.
     ''' </summary>
     Public Sub CerrarAlMostrar(ByVal dialogo As Form)
