@@ -26,6 +26,25 @@ Public Class PrincipalTests
     End Sub
 
     <Fact>
+    Public Sub CancelarParaElTrabajoYVuelveAComprobarLaLicencia()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("principal"))
+                      f.edPasos.Text = "00000005"
+                      f.btCancelar.Enabled = True
+                      f.lbTotal.Text = "2/24"
+                      Dim licencia As Boolean = False
+                      AddHandler f.frmLic.Shown, Sub() licencia = True
+                      CerrarAlMostrar(f.frmLic)
+                      ResponderMensajes(DialogResult.OK, Sub() Llamar(f, "btCancelar_Click"))
+                      Assert.True(CBool(Campo(f, "mCancelar")))
+                      Assert.False(f.btCancelar.Enabled)
+                      Assert.True(f.btAtras.Enabled)
+                      Assert.Equal("0/24 " & f.RM.GetString("String04"), f.lbTotal.Text)
+                      Assert.True(licencia)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SeleccionDeRecorteSobreLaVistaPrevia()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Principal(CarpetaNueva("principal"))
