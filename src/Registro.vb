@@ -98,9 +98,7 @@ Public Class Registro
             key.SetValue("LiveViewModo", LiveViewModo.ToString, RegistryValueKind.String)
             key.SetValue("Bloqueo", Bloqueo.ToString, RegistryValueKind.String)
 
-            ' Passed as a Boolean rather than text. With RegistryValueKind.String, SetValue stores
-            ' its ToString form, which matches the other flags.
-            key.SetValue("InvertirImagenes", InvertirImagenes, RegistryValueKind.String)
+            key.SetValue("InvertirImagenes", InvertirImagenes.ToString, RegistryValueKind.String)
 
             key.SetValue("TamSalida", TamSalida.ToString, RegistryValueKind.String)
             key.SetValue("Apilamiento", Apilamiento.ToString, RegistryValueKind.String)

@@ -55,6 +55,7 @@ Partial Public Class frmPrincipal
         frmConfiguracion.listaPasos.SelectedIndex = cfg.PasosMotor
         frmConfiguracion.edRecorridoVarilla.Text = cfg.PasosHusillo.ToString
         frmConfiguracion.edDientesRueda.Text = cfg.DientesRueda.ToString
+        frmConfiguracion.edTEstabilizacion.Text = cfg.TiempoEstabilizacion.ToString
 
         frmConfiguracion.edPathFotos.Text = cfg.PathFotos
         frmConfiguracion.edNumFoto.Text = cfg.NumFoto.ToString
@@ -97,8 +98,8 @@ Partial Public Class frmPrincipal
 
         frmConfiguracion.btDebug.Checked = cfg.ModoDebug
 
-        frmCfg.btInvertirImagenes.Checked = cfg.InvertirImagenes
-        frmCfg.edTamSalida.Text = cfg.TamSalida
+        frmConfiguracion.btInvertirImagenes.Checked = cfg.InvertirImagenes
+        frmConfiguracion.edTamSalida.Text = cfg.TamSalida
 
         Dim Res As String = Lic.VerificaLicencia(cfg.mLicencia, cfg.NumSerie)
 

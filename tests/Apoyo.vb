@@ -142,6 +142,8 @@ Public Module Apoyo
         conf.listaPasos.SelectedIndex = cfg.PasosMotor
         conf.edRecorridoVarilla.Text = cfg.PasosHusillo.ToString
         conf.edDientesRueda.Text = cfg.DientesRueda.ToString
+        conf.edTEstabilizacion.Text = cfg.TiempoEstabilizacion.ToString
+        conf.edTamSalida.Text = cfg.TamSalida
         conf.edPathFotos.Text = cfg.PathFotos
         conf.edNumFoto.Text = cfg.NumFoto.ToString
         conf.rbLiveViewAuto.Checked = True
@@ -151,6 +153,7 @@ Public Module Apoyo
         f.InicializalistaPasos()
         f.listaGrados.SelectedIndex = cfg.Grados
         f.edFotogramas.Text = cfg.Fotogramas.ToString
+        PonerCampo(f, "mIndice", 1)
         PonerCampo(f, "USBOpen", True)
         If File.Exists(D2XX_Unit_NET.FicheroLogMotor) Then File.Delete(D2XX_Unit_NET.FicheroLogMotor)
         Application.DoEvents()
@@ -164,6 +167,7 @@ Public Module Apoyo
         If frmPrincipal.controller IsNot Nothing Then frmPrincipal.controller.actionPerformed("close")
         frmPrincipal.controller = Nothing
         frmPrincipal.model = Nothing
+        frmPrincipal.m_cmbTbl.Clear()
         EDSDK.SinCamara = False
         EDSDK.Ocupada = 0
         Global.Macrofotografia.My.MyProject.Forms.frmPrincipal = Nothing

@@ -26,7 +26,7 @@ Public Class CamaraTests
     Public Sub ConectarLlenaLosCombosYDesconectarLosVacia()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
-                      Dim modoAE As ComboBox = CType(Campo(f, "AEModeCmb"), ComboBox)
+                      Dim modoAE As ComboBox = CType(Campo(f, "_AEModeCmb"), ComboBox)
                       Assert.Equal("Canon EOS (simulada)", f.edCamara.Text)
                       Assert.Equal(New Object() {"P", "Tv", "Av", "M"}, modoAE.Items.Cast(Of Object).ToArray())
                       Assert.Equal("P", modoAE.Text)

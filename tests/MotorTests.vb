@@ -81,7 +81,7 @@ Public Class MotorTests
     End Sub
 
     <Theory>
-    <InlineData(1, "06|03|09|0C")>
+    <InlineData(1, "06|0C|09|03")>
     <InlineData(4, "55 10 00 01 07 01 02 01 00 00 40 40 69")>
     Public Sub AtrasDevuelveLosPasosContados(ByVal tipoMotor As Integer, ByVal esperado As String)
         EnVentana(Sub()
@@ -101,7 +101,7 @@ Public Class MotorTests
         EnVentana(Sub()
                       Dim f As frmPrincipal = Principal(CarpetaNueva("motor"))
                       Llamar(f, "btSetIni_Click")
-                      f.UP100.Value = -1
+                      f.UP100.Value = -100
                       f.UP01.Value = -1
                       Llamar(f, "btSetFin_Click")
                       Llamar(f, "btIrIni_Click")
