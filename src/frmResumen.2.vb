@@ -17,7 +17,7 @@ Partial Public Class frmResumen
 
             ' Dispose the displayed images and force collection first, so that no bitmap still
             ' holds a file that is deleted below.
-            If Not IsNothing(Imagen.Image) Then Imagen.Image.Dispose()
+            If Not IsNothing(Imagen.Image) Then Imagen.Image.Dispose() : Imagen.Image = Nothing
             If Not IsNothing(ImagenOriginal.Image) Then ImagenOriginal.Image.Dispose()
             Call GC.Collect()
             Call GC.WaitForPendingFinalizers()

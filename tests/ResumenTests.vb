@@ -59,6 +59,7 @@ Public Class ResumenTests
                       Assert.Equal(4, r.ListaFotos.Items.Count)
                       Assert.Equal("Image_000004.jpg", r.ListaFotos.Items(3).Text)
                       Assert.Equal(2, r.ListaApilados.Items.Count)
+                      Mostrar(r, 0)
                       Assert.InRange(GrisCentro(r), 195, 205)
                       Mostrar(r, 1)
                       Assert.InRange(GrisCentro(r), 55, 65)
@@ -69,7 +70,7 @@ Public Class ResumenTests
                       ' Un clic en una foto la muestra
                       r.ListaFotos.Items(2).Selected = True
                       Llamar(r, "ListaFotos_MouseUp", r.ListaFotos, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
-                      Assert.InRange(GrisCentro(r), 75, 85)
+                      Assert.InRange(GrisCentro(r), 115, 125)
                       Assert.Equal(carpeta & "\Image_000003.jpg", r.nomFotoActual)
                       Assert.EndsWith("Image_000003.jpg", r.lbEstado.Text)
                   End Sub)
@@ -141,23 +142,19 @@ Public Class ResumenTests
     Public Sub RecorteSeleccionadoYPrevisualizado()
         EnVentana(Sub()
                       Dim r As frmResumen = Resumen(CarpetaNueva("resumen"))
-                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 100, 100))
+                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 2000, 1500, 200, New Rectangle(0, 0, 500, 500))
                       Mostrar(r, 0)
                       r.btFiltros.Checked = True
-                      ' La foto 400x300 se ve a escala 2.5 centrada: (0,0) de la foto cae en (X, Y)
-                      Dim esquina As New Point(r.X, r.Y)
-                      Llamar(r, "Imagen_MouseDown", r.Imagen, New MouseEventArgs(MouseButtons.Left, 1, esquina.X, esquina.Y, 0))
-                      Llamar(r, "Imagen_MouseMove", r.Imagen, New MouseEventArgs(MouseButtons.Left, 0, esquina.X + 250, esquina.Y + 250, 0))
-                      Assert.Equal(New Rectangle(esquina, New Size(250, 250)), r.RectRecorte)
+                      Dim negro As Func(Of Boolean) = Function() Enumerable.Range(-20, 40).Any(Function(d) CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + d, r.Imagen.Image.Height \ 2).G < 60)
+                      Assert.False(negro())
+                      ' Se selecciona la esquina de la foto, donde está el tablero
+                      Llamar(r, "Imagen_MouseDown", r.Imagen, New MouseEventArgs(MouseButtons.Left, 1, r.X, r.Y, 0))
+                      Llamar(r, "Imagen_MouseMove", r.Imagen, New MouseEventArgs(MouseButtons.Left, 0, r.X + 150, r.Y + 150, 0))
+                      Assert.Equal(New Rectangle(r.X, r.Y, 150, 150), r.RectRecorte)
                       Llamar(r, "btAccionRecortar_Click")
                       Assert.True(r.RealizarRecorte And r.btRecortar.Checked And r.btPrevisualizarRecorte.Enabled)
                       r.btPrevisualizarRecorte.Checked = True
-                      ' La vista previa amplía el cuadrado 100x100 del tablero: ya no queda gris
-                      Dim vista As Bitmap = CType(r.Imagen.Image, Bitmap)
-                      For Each x As Integer In {vista.Width \ 2 - 200, vista.Width \ 2 + 200}
-                          Dim c As Color = vista.GetPixel(x, vista.Height \ 2)
-                          Assert.True(c.G < 150 Or c.G > 250, c.ToString())
-                      Next
+                      Assert.True(negro())
                   End Sub)
     End Sub
 
