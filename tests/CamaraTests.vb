@@ -29,16 +29,14 @@ Public Class CamaraTests
                       Dim modoAE As ComboBox = CType(Campo(f, "_AEModeCmb"), ComboBox)
                       Assert.Equal("Canon EOS (simulada)", f.edCamara.Text)
                       Assert.Equal(New Object() {"P", "Tv", "Av", "M"}, modoAE.Items.Cast(Of Object).ToArray())
-                      Assert.Equal("P", modoAE.Text)
                       Assert.Equal(5, f.TvCmb.Items.Count)
-                      Assert.Equal("1/60", f.TvCmb.Text)
-                      Assert.Equal("8", f.AvCmb.Text)
-                      Assert.Equal("100", f.ISOSpeedCmb.Text)
-                      Assert.Equal("Evaluativa", f.MeteringModeCmb.Text)
                       Assert.Equal("+1", f.ExposureCompCmb.Items(4))
-                      Assert.Equal("JPEG grande fina", f.ImageQualityCmb.Text)
-                      Assert.Equal("Automático", f.Balance.Text)
-                      Assert.Equal("5200 K", f.Temperatura.Text)
+                      ' Cada combo muestra el valor actual de la cámara
+                      For Each combo As KeyValuePair(Of Integer, ComboBox) In New Dictionary(Of Integer, ComboBox) From {
+                              {1024, modoAE}, {1026, f.ISOSpeedCmb}, {1027, f.MeteringModeCmb}, {1029, f.AvCmb}, {1030, f.TvCmb},
+                              {1031, f.ExposureCompCmb}, {256, f.ImageQualityCmb}, {262, f.Balance}, {263, f.Temperatura}}
+                          Assert.Equal(CType(CameraProperty.g_PropList(combo.Key), Hashtable)(ValorEnCamara(combo.Key)), combo.Value.Text)
+                      Next
                       Assert.Equal(f.RM.GetString("String38") & " 80%", f.InfoTextBox.Text)
                       Assert.Equal(f.RM.GetString("String39"), f.btConectarCamara.Text)
                       Assert.True(f.TakeBtn.Enabled And f.btFoto.Enabled And f.btLiveView.Enabled)
