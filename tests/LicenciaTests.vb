@@ -14,7 +14,7 @@ Public Class LicenciaTests
         File.WriteAllBytes(sobrante, New Byte() {1})
         Dim inicio As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Macrofotografia.exe") & """")
         inicio.UseShellExecute = False
-        inicio.EnvironmentVariables("MONO_REGISTRY_PATH") = CarpetaNueva("registro")
+        inicio.EnvironmentVariables("HOME") = CarpetaNueva("inicio")
         Dim programa As Process = Process.Start(inicio)
         Try
             Dim reloj As Stopwatch = Stopwatch.StartNew()
