@@ -118,6 +118,19 @@ Public Class CamaraTests
     End Sub
 
     <Fact>
+    Public Sub EnModoSemiCadaMovimientoTomaUnaFotoPrevia()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      frmPrincipal.cfg.LiveViewModo = 2
+                      Dim previa As String = Path.GetTempPath() & "MacroTmp" & frmPrincipal.numFotoPrevia & ".jpg"
+                      f.UP05.Value = 5
+                      Esperar(Function() f.nomFotoActual = previa)
+                      Assert.Equal(5, BytesMotor().Length)
+                      Assert.Equal(1, frmPrincipal.model.numFoto)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub VisorEnDirecto()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
