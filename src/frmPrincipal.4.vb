@@ -135,7 +135,9 @@ Partial Public Class frmPrincipal
         If Not (Res = "Licencia correcta") Then
             MsgBox(Res, MsgBoxStyle.Critical)
             frmLic.ShowDialog()
-            Me.Close()
+            ' The close waits for the message loop: closed inside Load, the form is disposed
+            ' while Application.Run is still showing it.
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             Exit Sub
         End If
 

@@ -7,26 +7,65 @@ Imports Microsoft.Win32
 Public Class LicenciaTests
 
     <Fact>
-    Public Sub ElArranqueBorraLosTemporalesYAbreElDialogoDeLicencia()
+    Public Sub ElArranqueBorraLosTemporalesYTrasElRechazoTerminaLimpio()
         Dim titulo As String = Nothing
         EnVentana(Sub() titulo = New frmLicencia().Text)
         Dim sobrante As String = Path.Combine(Path.GetTempPath(), "MacroTmp987654.jpg")
         File.WriteAllBytes(sobrante, New Byte() {1})
         Dim inicio As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Macrofotografia.exe") & """")
         inicio.UseShellExecute = False
+        inicio.RedirectStandardError = True
         inicio.EnvironmentVariables("HOME") = CarpetaNueva("inicio")
         Dim programa As Process = Process.Start(inicio)
+        Dim errores As Threading.Tasks.Task(Of String) = programa.StandardError.ReadToEndAsync()
         Try
-            Dim reloj As Stopwatch = Stopwatch.StartNew()
-            Do Until Ventanas().Contains("""" & titulo & """")
-                Assert.False(programa.HasExited)
-                Assert.True(reloj.Elapsed.TotalSeconds < 60, "No se abrió el diálogo de licencia")
-                Threading.Thread.Sleep(250)
-            Loop
+            ' Sin licencia guardada: el diálogo, el rechazo, otra vez el diálogo y el cierre
+            CerrarVentana(titulo, programa)
+            CerrarVentana("Macrofotografia", programa)
+            CerrarVentana(titulo, programa)
+            Assert.True(programa.WaitForExit(60000), "El programa no terminó")
         Finally
-            programa.Kill()
+            If Not programa.HasExited Then programa.Kill()
         End Try
         Assert.False(File.Exists(sobrante))
+        Assert.Equal("", errores.Result)
+        Assert.Equal(0, programa.ExitCode)
+    End Sub
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal nombre As IntPtr) As IntPtr
+    Private Declare Function XInternAtom Lib "libX11.so.6" (ByVal pantalla As IntPtr, ByVal nombre As String, ByVal soloSiExiste As Integer) As Long
+    Private Declare Function XSendEvent Lib "libX11.so.6" (ByVal pantalla As IntPtr, ByVal ventana As Long, ByVal propagar As Integer, ByVal mascara As Long, ByVal evento() As Long) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal pantalla As IntPtr) As Integer
+
+    Private Shared ReadOnly cerradas As New HashSet(Of Long)
+
+    ''' <summary>
+    ''' Closes the program's window with that title, once it shows, as its close box does: Xvfb
+    ''' has no window manager, so the window gets the WM_DELETE_WINDOW message itself.
+    ''' </summary>
+    Private Shared Sub CerrarVentana(ByVal titulo As String, ByVal programa As Process)
+        Dim reloj As Stopwatch = Stopwatch.StartNew()
+        Dim ventana As Long
+        Do
+            ventana = (From linea In Ventanas().Split(ControlChars.Lf)
+                       Where linea.StartsWith("     0x") AndAlso linea.Contains("""" & titulo & """")
+                       Select Convert.ToInt64(linea.Trim().Split(" "c)(0), 16)).Except(cerradas).FirstOrDefault()
+            If ventana <> 0 Then Exit Do
+            Assert.False(programa.HasExited, "El programa terminó antes de mostrar " & titulo)
+            Assert.True(reloj.Elapsed.TotalSeconds < 60, "No se abrió la ventana " & titulo)
+            Threading.Thread.Sleep(250)
+        Loop
+        cerradas.Add(ventana)
+        Dim pantalla As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim evento(23) As Long
+        evento(0) = 33 ' ClientMessage
+        evento(3) = pantalla.ToInt64()
+        evento(4) = ventana
+        evento(5) = XInternAtom(pantalla, "WM_PROTOCOLS", 0)
+        evento(6) = 32
+        evento(7) = XInternAtom(pantalla, "WM_DELETE_WINDOW", 0)
+        XSendEvent(pantalla, ventana, 0, 0, evento)
+        XCloseDisplay(pantalla)
     End Sub
 
     Private Shared Function Ventanas() As String
