@@ -21,14 +21,18 @@ Public Class frmSubApilado
 
 #Region "Ventana y eventos de ventana"
     ''' <summary>
-    ''' When the user closes the form it is only hidden and the close is cancelled, so the same
-    ''' instance and its controls survive for the next run. The current values are written to cfg,
-    ''' with method names stored per program. Other close reasons close normally without saving.
+    ''' When the user closes the modeless form it is only hidden and the close is cancelled, so
+    ''' the same instance and its controls survive for the next run; a modal one closes, which
+    ''' does not dispose it. The current values are written to cfg, with method names stored per
+    ''' program. Other close reasons close normally without saving.
     ''' </summary>
     Private Sub frmSubApilado_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            Me.Hide()
-            e.Cancel = True
+            ' Mono enables the windows behind a modal form again only when it really closes.
+            If Not Modal Then
+                Me.Hide()
+                e.Cancel = True
+            End If
             cfg.SubApiladoRadio1 = edApiladoHeliconRadio.Value
             cfg.SubApiladoSuavizado1 = edApiladoHeliconSuavizado.Value
             cfg.SubApiladoContraste1 = edApiladoContraste.Value

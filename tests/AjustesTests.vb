@@ -70,6 +70,27 @@ Public Class AjustesTests
     End Sub
 
     <Fact>
+    Public Sub CerrarLaVentanaDeSubapiladoDejaUsableLaPrincipalYGuardaSusValores()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("ajustes"))
+                      Dim helicon As frmSubApilado = f.frmSubApiladoHelicon
+                      Dim vistos As New List(Of Decimal)
+                      AddHandler helicon.Shown, Sub()
+                                                    vistos.Add(helicon.edSubapiladoValor.Value)
+                                                    helicon.edSubapiladoValor.Value = 7
+                                                    helicon.BeginInvoke(New Action(AddressOf helicon.Close))
+                                                End Sub
+                      f.btSubStackHelicon.Checked = True
+                      Assert.True(f.Enabled)
+                      Assert.Equal(7, frmPrincipal.cfg.SubApilado)
+                      f.btSubStackHelicon.Checked = False
+                      f.btSubStackHelicon.Checked = True
+                      Assert.True(f.Enabled)
+                      Assert.Equal(New Decimal() {16, 7}, vistos.ToArray())
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ElSubapiladoCopiaCadaGrupoHastaLaLicencia()
         EnVentana(Sub()
                       Dim carpeta As String = CarpetaNueva("ajustes")
