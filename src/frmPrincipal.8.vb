@@ -744,8 +744,10 @@ Partial Class frmPrincipal
                     Dim fScaleY As Integer = Convert.ToInt32((ancho - Alto_nuevo) / 2)
 
                     'For smoother sizing...
-                    Imagen.Image = New Bitmap(Alto, ancho, Imaging.PixelFormat.Format24bppRgb)
-                    Dim grHandle As Graphics = Graphics.FromImage(Imagen.Image)
+                    ' The frame is drawn into a bitmap of its own, which the window thread does not
+                    ' paint until it is handed to Imagen below.
+                    Dim bmpFrame As New Bitmap(Alto, ancho, Imaging.PixelFormat.Format24bppRgb)
+                    Dim grHandle As Graphics = Graphics.FromImage(bmpFrame)
                     'Si he definido que se inviertan las imagenes, lo hago mediante un continue___
                     If cfg.InvertirImagenes Then
                         grHandle.RotateTransform(180) ' rotate by 180 degrees
@@ -762,6 +764,8 @@ Partial Class frmPrincipal
                     grHandle.Dispose()
                     bmpLiveView.Dispose()
                     stmLiveView.Dispose()
+                    ' Handed on the window thread; a frame that arrives after the stop is dropped.
+                    Me.BeginInvoke(New MethodInvoker(Sub() If LiveViewRunning Then Imagen.Image = bmpFrame))
 
                 Catch exStream As Exception
                 Finally
