@@ -304,7 +304,7 @@ Partial Public Class frmPrincipal
                                 Dim centroX As Integer = Convert.ToInt32((WidthMonitor - iniX) / 2)
                                 Dim centroY As Integer = Convert.ToInt32((HeightMonitor - iniY) / 2)
 
-                                Dim factor As Double = 0
+                                Dim factor As Double = 1
 
                                 ' Fit-to-preview scale: factor is the smaller of preview/image for
                                 ' height and width. For example, 4000x3000 into 1000x600 gives

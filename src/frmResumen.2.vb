@@ -92,7 +92,7 @@ Partial Public Class frmResumen
                                     Alto = Me.Height - 106
 
 
-                                    Dim ratio As Double = 0
+                                    Dim ratio As Double = 1
                                     ' The scale is the smaller of the two fit ratios, so the whole
                                     ' bitmap fits the preview area.
                                     If bm.Width > Ancho Or bm.Height > Alto Then

@@ -238,11 +238,9 @@ Partial Public Class frmResumen
                             PosY_v = convert.ToInt32((alto_p - alto_v) / 2)
                             ' fresize_i is the factor that fits the photo into the work area.
                             ' Example: 6000x4000 into 1200x800 gives 800/4000 = 0.2 and 1200/6000
-                            ' = 0.2, so the factor is 0.2 and the displayed image is 1200x800. If
-                            ' the photo already fits, the factor stays 0. The divisions by it
-                            ' below then give infinity or NaN, and Convert.ToInt32 throws
-                            ' OverflowException, ending in the outer Catch.
-                            fresize_i = 0
+                            ' = 0.2, so the factor is 0.2 and the displayed image is 1200x800. A
+                            ' photo that already fits is shown at its own size, factor 1.
+                            fresize_i = 1
                             If imgPhoto.Width > ancho_p Or imgPhoto.Height > alto_p Then
                                 If (alto_p / imgPhoto.Height) < (ancho_p / imgPhoto.Width) Then
                                     fresize_i = IIf((alto_p / imgPhoto.Height) > 1, imgPhoto.Height / alto_p, alto_p / imgPhoto.Height)

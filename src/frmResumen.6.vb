@@ -175,7 +175,7 @@ Partial Public Class frmResumen
                     Ancho = Me.Width - 441
                     Alto = Me.Height - 106
 
-                    Dim RatioAux As Double = 0
+                    Dim RatioAux As Double = 1
                     Dim AnchoAux As Integer
                     Dim AltoAux As Integer
                     Dim Xaux As Integer

@@ -183,14 +183,15 @@ Public Module Apoyo
     End Function
 
     ''' <summary>
-    ''' Runs the work answering each message box the program shows with the given button.
+    ''' Runs the work answering each message box the program shows with the given button, or with
+    ''' OK where the box has no such button (an error message).
     ''' </summary>
     Public Sub ResponderMensajes(ByVal respuesta As DialogResult, ByVal accion As Action)
         Dim reloj As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler reloj.Tick, Sub()
                                    For Each ventana As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                        If ventana.GetType().Name = "MessageBoxForm" Then
-                                           ventana.Controls.OfType(Of Button).First(Function(b) b.Text = respuesta.ToString()).PerformClick()
+                                           ventana.Controls.OfType(Of Button).First(Function(b) b.Text = respuesta.ToString() OrElse b.Text = "OK").PerformClick()
                                        End If
                                    Next
                                End Sub

@@ -138,6 +138,20 @@ Public Class ResumenTests
                   End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Selects the 150x150 top-left corner of the shown stack on the preview and arms the crop.
+    ''' </summary>
+    Private Shared Sub Recortar(ByVal r As frmResumen)
+        Llamar(r, "Imagen_MouseDown", r.Imagen, New MouseEventArgs(MouseButtons.Left, 1, r.X, r.Y, 0))
+        Llamar(r, "Imagen_MouseMove", r.Imagen, New MouseEventArgs(MouseButtons.Left, 0, r.X + 150, r.Y + 150, 0))
+        Assert.Equal(New Rectangle(r.X, r.Y, 150, 150), r.RectRecorte)
+        Llamar(r, "btAccionRecortar_Click")
+    End Sub
+
+    Private Shared Function NegroEnElCentro(ByVal r As frmResumen) As Boolean
+        Return Enumerable.Range(-20, 40).Any(Function(d) CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + d, r.Imagen.Image.Height \ 2).G < 60)
+    End Function
+
     <Fact>
     Public Sub RecorteSeleccionadoYPrevisualizado()
         EnVentana(Sub()
@@ -145,16 +159,46 @@ Public Class ResumenTests
                       EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 2000, 1500, 200, New Rectangle(0, 0, 500, 500))
                       Mostrar(r, 0)
                       r.btFiltros.Checked = True
-                      Dim negro As Func(Of Boolean) = Function() Enumerable.Range(-20, 40).Any(Function(d) CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + d, r.Imagen.Image.Height \ 2).G < 60)
-                      Assert.False(negro())
+                      Assert.False(NegroEnElCentro(r))
                       ' Se selecciona la esquina de la foto, donde está el tablero
-                      Llamar(r, "Imagen_MouseDown", r.Imagen, New MouseEventArgs(MouseButtons.Left, 1, r.X, r.Y, 0))
-                      Llamar(r, "Imagen_MouseMove", r.Imagen, New MouseEventArgs(MouseButtons.Left, 0, r.X + 150, r.Y + 150, 0))
-                      Assert.Equal(New Rectangle(r.X, r.Y, 150, 150), r.RectRecorte)
-                      Llamar(r, "btAccionRecortar_Click")
+                      Recortar(r)
                       Assert.True(r.RealizarRecorte And r.btRecortar.Checked And r.btPrevisualizarRecorte.Enabled)
                       r.btPrevisualizarRecorte.Checked = True
-                      Assert.True(negro())
+                      Assert.True(NegroEnElCentro(r))
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A stack smaller than the preview is shown at its own size (scale 1): the crop preview and
+    ''' the crop written on exit take the selected pixels as they are.
+    ''' </summary>
+    <Fact>
+    Public Sub RecorteDeUnApiladoMenorQueElVisor()
+        EnVentana(Sub()
+                      Dim r As frmResumen = Resumen(CarpetaNueva("resumen"))
+                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 160, 160))
+                      Mostrar(r, 0)
+                      r.btFiltros.Checked = True
+                      Recortar(r)
+                      ResponderMensajes(DialogResult.OK, Sub() r.btPrevisualizarRecorte.Checked = True)
+                      Assert.True(NegroEnElCentro(r))
+                      Assert.InRange(CInt(CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + 85, r.Imagen.Image.Height \ 2).G), 0, 10)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SalirGrabaElRecorteDeUnApiladoMenorQueElVisor()
+        EnVentana(Sub()
+                      Dim carpeta As String = CarpetaNueva("resumen")
+                      Dim r As frmResumen = Resumen(carpeta)
+                      Mostrar(r, 0)
+                      r.btFiltros.Checked = True
+                      Recortar(r)
+                      Llamar(r, "btAplicar_Click")
+                      ResponderMensajes(DialogResult.Yes, Sub() Llamar(r, "btSalir_Click"))
+                      Using apilado As Bitmap = LeerFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"))
+                          Assert.Equal(New Size(150, 150), apilado.Size)
+                      End Using
                   End Sub)
     End Sub
 
