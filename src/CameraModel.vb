@@ -10,14 +10,17 @@ Public Class CameraModel
     Private propertiesDesc As New Hashtable
 
     ''' <summary>
-    ''' Number of the next photo. It starts at the configured next number and goes up by one for
-    ''' each downloaded photo that is not a preview.
+    ''' Number of the next photo. It starts at the configured next number, or after the last photo
+    ''' of an earlier camera session, and goes up by one for each downloaded photo that is not a
+    ''' preview.
     ''' </summary>
     Public numFoto As Integer
 
     Public Sub New(ByVal camera As IntPtr)
         Me.camera = camera
         numFoto = frmPrincipal.cfg.NumFoto
+        ' A camera connected again in the same run goes on after the photos of the last session.
+        If frmPrincipal.model IsNot Nothing Then numFoto = Math.Max(numFoto, frmPrincipal.model.numFoto)
     End Sub
 
     Public Function getCameraObject() As IntPtr

@@ -30,6 +30,8 @@ Partial Public Class frmResumen
         ListaApilados.Items.Clear()
         If Not IsNothing(Imagen.Image) Then Imagen.Image.Dispose()
         Imagen.Image = Nothing
+        ImagenOriginal.Image = Nothing
+        lbEstado.Text = ""
         nomFotoActual = ""
         numApilado = 0
         lbResumen.Text = ""
@@ -522,9 +524,6 @@ Partial Public Class frmResumen
     End Sub
 
     ''' <summary>
-    ''' This only repaints; no filter is run again.
-    ''' </summary>
-    ''' <summary>
     ''' Checked, the filter panel takes the place of the stacking panel and the shown stack is drawn
     ''' with the filters; the grid and the crop selection work only then.
     ''' </summary>
@@ -560,6 +559,9 @@ Partial Public Class frmResumen
         AplicarFiltros()
     End Sub
 
+    ''' <summary>
+    ''' This only repaints; no filter is run again.
+    ''' </summary>
     Private Sub btCuadricula_CheckedChanged(sender As Object, e As System.EventArgs) Handles btCuadricula.CheckedChanged
         Imagen.Refresh()
 

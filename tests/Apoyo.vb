@@ -184,14 +184,16 @@ Public Module Apoyo
 
     ''' <summary>
     ''' Runs the work answering each message box the program shows with the given button, or with
-    ''' OK where the box has no such button (an error message).
+    ''' OK where the box has no such button (an error message); gives back how many it answered.
     ''' </summary>
-    Public Sub ResponderMensajes(ByVal respuesta As DialogResult, ByVal accion As Action)
+    Public Function ResponderMensajes(ByVal respuesta As DialogResult, ByVal accion As Action) As Integer
         Dim reloj As New Windows.Forms.Timer With {.Interval = 100}
+        Dim respondidos As Integer = 0
         AddHandler reloj.Tick, Sub()
                                    For Each ventana As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                        If ventana.GetType().Name = "MessageBoxForm" Then
                                            ventana.Controls.OfType(Of Button).First(Function(b) b.Text = respuesta.ToString() OrElse b.Text = "OK").PerformClick()
+                                           respondidos += 1
                                        End If
                                    Next
                                End Sub
@@ -201,7 +203,8 @@ Public Module Apoyo
         Finally
             reloj.Dispose()
         End Try
-    End Sub
+        Return respondidos
+    End Function
 
     ''' <summary>
     ''' Closes every dialog of the form as soon as it shows.

@@ -118,6 +118,21 @@ Public Class CamaraTests
     End Sub
 
     <Fact>
+    Public Sub TrasReconectarLaCamaraLaNumeracionSigue()
+        EnVentana(Sub()
+                      Dim carpeta As String = CarpetaNueva("camara")
+                      Dim f As frmPrincipal = Conectada(carpeta)
+                      Llamar(f, "btFoto_Click")
+                      Esperar(Function() f.nomFotoActual = carpeta & "\Image_000001.jpg")
+                      Llamar(f, "btConectarCamara_Click")
+                      Llamar(f, "btConectarCamara_Click")
+                      Esperar(Function() f.TvCmb.Text <> "")
+                      Llamar(f, "btFoto_Click")
+                      Esperar(Function() f.nomFotoActual = carpeta & "\Image_000002.jpg")
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub EnModoSemiCadaMovimientoTomaUnaFotoPrevia()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))

@@ -63,16 +63,20 @@ Public Class CapturaTests
                       RemoveHandler r.Shown, primera
                       Assert.Equal(1, r.numApilado)
 
-                      Dim fotos As String() = Nothing, apilados As Integer = -1, imagen As Image = Nothing
+                      Dim fotos As String() = Nothing, apilados As Integer = -1, imagen As Image = Nothing, estado As String = Nothing
                       AddHandler r.Shown, Sub()
                                               fotos = Textos(r.ListaFotos)
                                               apilados = r.ListaApilados.Items.Count
                                               imagen = r.Imagen.Image
+                                              estado = r.lbEstado.Text
                                           End Sub
                       Llamar(f, "btEnviar_Click")
                       Assert.Equal(New String() {"Image_000004.jpg", "Image_000005.jpg", "Image_000006.jpg"}, fotos)
                       Assert.Equal(0, apilados)
                       Assert.Null(imagen)
+                      Assert.Equal("", estado)
+                      ' Sin apilados no hay nada que volver a cargar al cambiar el tamaño
+                      Assert.Equal(0, ResponderMensajes(DialogResult.OK, Sub() r.Width -= 40))
                       Assert.Equal(0, r.numApilado)
                       Assert.Equal("", r.edResumen.Text)
                   End Sub)
