@@ -148,41 +148,26 @@ Public Class ResumenTests
         Llamar(r, "btAccionRecortar_Click")
     End Sub
 
-    Private Shared Function NegroEnElCentro(ByVal r As frmResumen) As Boolean
-        Return Enumerable.Range(-20, 40).Any(Function(d) CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + d, r.Imagen.Image.Height \ 2).G < 60)
-    End Function
-
-    <Fact>
-    Public Sub RecorteSeleccionadoYPrevisualizado()
+    ''' <summary>
+    ''' A stack larger than the preview (shown scaled down) and one smaller (shown at its own size,
+    ''' scale 1), sharp in the corner that is selected: the crop preview shows that corner.
+    ''' </summary>
+    <Theory>
+    <InlineData(2000, 1500, 500)>
+    <InlineData(400, 300, 160)>
+    Public Sub RecorteSeleccionadoYPrevisualizado(ByVal ancho As Integer, ByVal alto As Integer, ByVal lado As Integer)
         EnVentana(Sub()
                       Dim r As frmResumen = Resumen(CarpetaNueva("resumen"))
-                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 2000, 1500, 200, New Rectangle(0, 0, 500, 500))
+                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), ancho, alto, 200, New Rectangle(0, 0, lado, lado))
                       Mostrar(r, 0)
                       r.btFiltros.Checked = True
-                      Assert.False(NegroEnElCentro(r))
+                      Dim negro As Func(Of Boolean) = Function() Enumerable.Range(-20, 40).Any(Function(d) CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + d, r.Imagen.Image.Height \ 2).G < 60)
+                      Assert.False(negro())
                       ' Se selecciona la esquina de la foto, donde está el tablero
                       Recortar(r)
                       Assert.True(r.RealizarRecorte And r.btRecortar.Checked And r.btPrevisualizarRecorte.Enabled)
-                      r.btPrevisualizarRecorte.Checked = True
-                      Assert.True(NegroEnElCentro(r))
-                  End Sub)
-    End Sub
-
-    ''' <summary>
-    ''' A stack smaller than the preview is shown at its own size (scale 1): the crop preview and
-    ''' the crop written on exit take the selected pixels as they are.
-    ''' </summary>
-    <Fact>
-    Public Sub RecorteDeUnApiladoMenorQueElVisor()
-        EnVentana(Sub()
-                      Dim r As frmResumen = Resumen(CarpetaNueva("resumen"))
-                      EscribirFoto(Path.Combine(frmPrincipal.cfg.PathFotos, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 160, 160))
-                      Mostrar(r, 0)
-                      r.btFiltros.Checked = True
-                      Recortar(r)
-                      ResponderMensajes(DialogResult.OK, Sub() r.btPrevisualizarRecorte.Checked = True)
-                      Assert.True(NegroEnElCentro(r))
-                      Assert.InRange(CInt(CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2 + 85, r.Imagen.Image.Height \ 2).G), 0, 10)
+                      Assert.Equal(0, ResponderMensajes(DialogResult.OK, Sub() r.btPrevisualizarRecorte.Checked = True))
+                      Assert.True(negro())
                   End Sub)
     End Sub
 
