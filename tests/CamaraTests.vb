@@ -114,16 +114,7 @@ Public Class CamaraTests
                       Assert.Equal(2, frmPrincipal.model.numFoto)
                       Assert.EndsWith("Image_000001.jpg", f.lbEstado.Text)
                       Assert.NotNull(f.Imagen.Image)
-                  End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub TrasReconectarLaCamaraLaNumeracionSigue()
-        EnVentana(Sub()
-                      Dim carpeta As String = CarpetaNueva("camara")
-                      Dim f As frmPrincipal = Conectada(carpeta)
-                      Llamar(f, "btFoto_Click")
-                      Esperar(Function() f.nomFotoActual = carpeta & "\Image_000001.jpg")
+                      ' Tras reconectar la cámara la numeración sigue
                       Llamar(f, "btConectarCamara_Click")
                       Llamar(f, "btConectarCamara_Click")
                       Esperar(Function() f.TvCmb.Text <> "")
