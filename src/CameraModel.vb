@@ -16,11 +16,17 @@ Public Class CameraModel
     ''' </summary>
     Public numFoto As Integer
 
+    ''' <summary>
+    ''' The model of the last camera session in this run, kept after a disconnect or a failed connect.
+    ''' </summary>
+    Friend Shared anterior As CameraModel
+
     Public Sub New(ByVal camera As IntPtr)
         Me.camera = camera
         numFoto = frmPrincipal.cfg.NumFoto
         ' A camera connected again in the same run goes on after the photos of the last session.
-        If frmPrincipal.model IsNot Nothing Then numFoto = Math.Max(numFoto, frmPrincipal.model.numFoto)
+        If anterior IsNot Nothing Then numFoto = Math.Max(numFoto, anterior.numFoto)
+        anterior = Me
     End Sub
 
     Public Function getCameraObject() As IntPtr

@@ -161,12 +161,13 @@ Public Module Apoyo
     End Function
 
     ''' <summary>
-    ''' Closes the camera session, if any, and drops the main window.
+    ''' Closes the camera session, if any, forgets the run's last one, and drops the main window.
     ''' </summary>
     Public Sub Cerrar()
         If frmPrincipal.controller IsNot Nothing Then frmPrincipal.controller.actionPerformed("close")
         frmPrincipal.controller = Nothing
         frmPrincipal.model = Nothing
+        CameraModel.anterior = Nothing
         frmPrincipal.m_cmbTbl.Clear()
         EDSDK.SinCamara = False
         EDSDK.Ocupada = 0

@@ -114,8 +114,11 @@ Public Class CamaraTests
                       Assert.Equal(2, frmPrincipal.model.numFoto)
                       Assert.EndsWith("Image_000001.jpg", f.lbEstado.Text)
                       Assert.NotNull(f.Imagen.Image)
-                      ' Tras reconectar la cámara la numeración sigue
+                      ' Tras reconectar la cámara la numeración sigue, aunque antes falle una conexión
                       Llamar(f, "btConectarCamara_Click")
+                      EDSDK.SinCamara = True
+                      Llamar(f, "btConectarCamara_Click")
+                      EDSDK.SinCamara = False
                       Llamar(f, "btConectarCamara_Click")
                       Esperar(Function() f.TvCmb.Text <> "")
                       Llamar(f, "btFoto_Click")
