@@ -55,6 +55,13 @@ Public Class frmSubApilado
         End If
     End Sub
     ''' <summary>
+    ''' Mono's ShowDialog disables every open form, a hidden one too, and a disabled form cannot be
+    ''' shown modal or used; so this window, hidden when closed, is enabled again while hidden.
+    ''' </summary>
+    Private Sub frmSubApilado_EnabledChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
+        If Not Visible And Not Enabled Then Enabled = True
+    End Sub
+    ''' <summary>
     ''' Restores the saved values. NumericUpDown throws if a stored value lies outside the designer
     ''' range: radius 1-50, smoothing 1-10, contrast at least 1. Load runs on the first Show of the
     ''' instance; later runs reuse the hidden form.

@@ -91,6 +91,32 @@ Public Class AjustesTests
     End Sub
 
     <Fact>
+    Public Sub LaVentanaDeSubapiladoCerradaEnLaPrincipalSeAbreDesdeElResumen()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("ajustes"))
+                      Dim combine As frmSubApilado = f.frmSubApiladoCombineZP
+                      f.btSubStackCombineZP.Checked = True
+                      combine.Close()
+                      AddHandler combine.VisibleChanged, Sub() If combine.Visible Then combine.BeginInvoke(New Action(AddressOf combine.Close))
+                      Dim r As frmResumen = f.frmRsm
+                      Dim fallo As Exception = Nothing, usable As Boolean
+                      AddHandler r.Shown, Sub()
+                                              Try
+                                                  r.btSubStackCombineZP.Checked = True
+                                                  usable = r.Visible And r.Enabled
+                                              Catch ex As Exception
+                                                  fallo = ex
+                                              End Try
+                                              r.BeginInvoke(New Action(AddressOf r.Close))
+                                          End Sub
+                      r.ShowDialog()
+                      Assert.Null(fallo)
+                      Assert.True(usable)
+                      Assert.True(f.Enabled)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ElSubapiladoCopiaCadaGrupoHastaLaLicencia()
         EnVentana(Sub()
                       Dim carpeta As String = CarpetaNueva("ajustes")
