@@ -199,6 +199,9 @@ Partial Public Class frmPrincipal
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            ' The licence dialog is reused, never closed for good, and owns the message boxes shown
+            ' over it; disposed here, it lets them go before the finalizers run at exit.
+            If disposing Then frmLic.Dispose()
         Finally
             ' Placed in Finally so the base form is disposed even if disposing the components
             ' throws.

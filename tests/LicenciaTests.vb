@@ -19,7 +19,10 @@ Public Class LicenciaTests
         Dim programa As Process = Process.Start(inicio)
         Dim errores As Threading.Tasks.Task(Of String) = programa.StandardError.ReadToEndAsync()
         Try
-            ' Sin licencia guardada: el diálogo, el rechazo, otra vez el diálogo y el cierre
+            ' Sin licencia guardada: el diálogo y su mensaje al verificar, el rechazo, otra vez el
+            ' diálogo y el cierre
+            Pulsar("Verificar licencia", programa)
+            Pulsar("OK", programa)
             CerrarVentana(titulo, programa)
             CerrarVentana("Macrofotografia", programa)
             CerrarVentana(titulo, programa)
@@ -28,7 +31,8 @@ Public Class LicenciaTests
             If Not programa.HasExited Then programa.Kill()
         End Try
         Assert.False(File.Exists(sobrante))
-        Assert.Equal("", errores.Result)
+        ' Mono's own keyboard set-up writes this line in some starts, whatever the program does.
+        Assert.Equal("", errores.Result.Replace("Could not set X locale modifiers" & vbLf, ""))
         Assert.Equal(0, programa.ExitCode)
     End Sub
 
@@ -37,25 +41,34 @@ Public Class LicenciaTests
     Private Declare Function XSendEvent Lib "libX11.so.6" (ByVal pantalla As IntPtr, ByVal ventana As Long, ByVal propagar As Integer, ByVal mascara As Long, ByVal evento() As Long) As Integer
     Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal pantalla As IntPtr) As Integer
 
-    Private Shared ReadOnly cerradas As New HashSet(Of Long)
+    Private Shared ReadOnly usadas As New HashSet(Of Long)
+
+    ''' <summary>
+    ''' The program's window with that name, once it shows, that was not used before; with
+    ''' interior, the window inside it, which gets a button's mouse.
+    ''' </summary>
+    Private Shared Function Buscar(ByVal nombre As String, ByVal programa As Process, ByVal interior As Boolean) As Long
+        Dim reloj As Stopwatch = Stopwatch.StartNew()
+        Do
+            Dim lineas As String() = Ventanas().Split(ControlChars.Lf).Select(Function(l) l.Trim()).ToArray()
+            For i As Integer = 0 To lineas.Length - 3
+                If lineas(i).StartsWith("0x") AndAlso lineas(i).Contains("""" & nombre & """") Then
+                    Dim ventana As Long = Convert.ToInt64(lineas(If(interior, i + 2, i)).Split(" "c)(0), 16)
+                    If usadas.Add(ventana) Then Return ventana
+                End If
+            Next
+            Assert.False(programa.HasExited, "El programa terminó antes de mostrar " & nombre)
+            Assert.True(reloj.Elapsed.TotalSeconds < 60, "No se abrió la ventana " & nombre)
+            Threading.Thread.Sleep(250)
+        Loop
+    End Function
 
     ''' <summary>
     ''' Closes the program's window with that title, once it shows, as its close box does: Xvfb
     ''' has no window manager, so the window gets the WM_DELETE_WINDOW message itself.
     ''' </summary>
     Private Shared Sub CerrarVentana(ByVal titulo As String, ByVal programa As Process)
-        Dim reloj As Stopwatch = Stopwatch.StartNew()
-        Dim ventana As Long
-        Do
-            ventana = (From linea In Ventanas().Split(ControlChars.Lf)
-                       Where linea.StartsWith("     0x") AndAlso linea.Contains("""" & titulo & """")
-                       Select Convert.ToInt64(linea.Trim().Split(" "c)(0), 16)).Except(cerradas).FirstOrDefault()
-            If ventana <> 0 Then Exit Do
-            Assert.False(programa.HasExited, "El programa terminó antes de mostrar " & titulo)
-            Assert.True(reloj.Elapsed.TotalSeconds < 60, "No se abrió la ventana " & titulo)
-            Threading.Thread.Sleep(250)
-        Loop
-        cerradas.Add(ventana)
+        Dim ventana As Long = Buscar(titulo, programa, False)
         Dim pantalla As IntPtr = XOpenDisplay(IntPtr.Zero)
         Dim evento(23) As Long
         evento(0) = 33 ' ClientMessage
@@ -65,6 +78,26 @@ Public Class LicenciaTests
         evento(6) = 32
         evento(7) = XInternAtom(pantalla, "WM_DELETE_WINDOW", 0)
         XSendEvent(pantalla, ventana, 0, 0, evento)
+        XCloseDisplay(pantalla)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the program's button with that text, once it shows: the left button pressed and
+    ''' released.
+    ''' </summary>
+    Private Shared Sub Pulsar(ByVal texto As String, ByVal programa As Process)
+        Dim ventana As Long = Buscar(texto, programa, True)
+        Dim pantalla As IntPtr = XOpenDisplay(IntPtr.Zero)
+        For Each tipo As Long In {4L, 5L} ' ButtonPress, ButtonRelease
+            Dim evento(23) As Long
+            evento(0) = tipo
+            evento(3) = pantalla.ToInt64()
+            evento(4) = ventana
+            evento(8) = 5L Or (5L << 32) ' x, y
+            evento(10) = If(tipo = 5L, 256L, 0L) Or (1L << 32) ' state (button 1 down on release), button 1
+            evento(11) = 1 ' same_screen
+            XSendEvent(pantalla, ventana, 0, 0, evento)
+        Next
         XCloseDisplay(pantalla)
     End Sub
 
