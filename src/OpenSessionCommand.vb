@@ -7,7 +7,7 @@ Public Class OpenSessionCommand
 
 
     ''' <summary>
-    ''' Always returns True. Only an err below zero is sent to observers.
+    ''' Always returns True. An err other than zero is sent to observers.
     ''' </summary>
     Public Overrides Function execute() As Boolean
         Dim err = 0
@@ -73,7 +73,7 @@ Public Class OpenSessionCommand
 
         End If
 
-        If (err < 0) Then
+        If (err <> 0) Then
             model.notifyObservers(commandName.errr, err)
         End If
 

@@ -34,7 +34,9 @@ Public Class SaveSettingCommand
         End If
 
         If (needRelease) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            ' The unlock result is kept only when the camera call itself succeeded.
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If
 

@@ -67,8 +67,9 @@ Partial Class frmPrincipal
         ' *************************************
         If isSDKLoaded = True Then
 
-            ' Teardown runs in this order: the controller closes first, then the camera object is
-            ' released, and only then is the SDK terminated.
+            ' Teardown runs in this order: live view stops, the controller closes, then the camera
+            ' object is released, and only then is the SDK terminated.
+            If LiveViewRunning Then btLiveView.Checked = False
             If Not IsNothing(controller) Then
                 controller.actionPerformed("close")
             End If
@@ -354,8 +355,11 @@ Partial Class frmPrincipal
                     SaveJpegWithCompressionSetting(Imagen2, NombreFoto, 100)
                     Imagen2.Dispose()
                     graph.Dispose()
-                    ' Objects not disposed above are finalized here rather than at some later
-                    ' collection, before the next large image is loaded.
+                    Imagen.Dispose()
+                    fuente.Dispose()
+                    pincel.Dispose()
+                    ' Freed memory is reclaimed here rather than at some later collection, before
+                    ' the next large image is loaded.
                     GC.Collect()
                     GC.WaitForPendingFinalizers()
 
@@ -616,12 +620,13 @@ Partial Class frmPrincipal
         Dim zoom As Integer = 0
         Dim camera As IntPtr = model.getCameraObject
         Dim buffer As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(zoom))
-        jpg = EDSDK.EdsGetPropertyData(camera, 1280, 0, Marshal.SizeOf(buffer), buffer)
+        jpg = EDSDK.EdsGetPropertyData(camera, 1280, 0, Marshal.SizeOf(zoom), buffer)
         zoom = Marshal.ReadInt32(buffer)
         ' Clears only bit value 2 and keeps the other bits, e.g. a read value of 6 is written back
-        ' as 4. InicializaLV instead writes the whole value 2.
+        ' as 4. InicializaLV instead writes the whole value 2. Nothing is written when the read
+        ' failed.
         zoom = zoom And Not 2
-        jpg = EDSDK.EdsSetPropertyData(camera, 1280, 0, Marshal.SizeOf(zoom), zoom)
+        If jpg = EDSDKErrors.EDS_ERR_OK Then jpg = EDSDK.EdsSetPropertyData(camera, 1280, 0, Marshal.SizeOf(zoom), zoom)
         Marshal.FreeHGlobal(buffer)
     End Sub
 
@@ -667,8 +672,10 @@ Partial Class frmPrincipal
             Dim err As UInteger = EDSDK.EdsCreateMemoryStream(0, stream)
             '# create image object instance
             err = EDSDK.EdsCreateEvfImageRef(stream, image)
+            ' A failed step releases what was made and goes on to the next pass.
             If (Not err = EDSDKErrors.EDS_ERR_OK) Then
                 EDSDK.EdsRelease(stream)
+                Continue Do
             End If
 
             '# download imagedata for liveviewimage
@@ -677,6 +684,7 @@ Partial Class frmPrincipal
             If Not err = EDSDKErrors.EDS_ERR_OK Then
                 EDSDK.EdsRelease(stream)
                 EDSDK.EdsRelease(image)
+                Continue Do
             End If
 
             '# get a pointer of stream
@@ -684,6 +692,7 @@ Partial Class frmPrincipal
             If Not err = EDSDKErrors.EDS_ERR_OK Then
                 EDSDK.EdsRelease(stream)
                 EDSDK.EdsRelease(image)
+                Continue Do
             End If
 
             '# get a length of stream
@@ -691,7 +700,7 @@ Partial Class frmPrincipal
             If Not err = EDSDKErrors.EDS_ERR_OK Then
                 EDSDK.EdsRelease(stream)
                 EDSDK.EdsRelease(image)
-                EDSDK.EdsRelease(addr)
+                Continue Do
             End If
 
             If err = EDSDKErrors.EDS_ERR_OK Then
@@ -769,11 +778,11 @@ Partial Class frmPrincipal
 
                 Catch exStream As Exception
                 Finally
-                    ' Stream, image and pointer are released on every frame, including when
-                    ' decoding throws, so each loop pass starts fresh.
+                    ' Stream and image are released on every frame, including when decoding
+                    ' throws, so each loop pass starts fresh. The pointer is the stream's own
+                    ' memory and goes with it.
                     EDSDK.EdsRelease(stream)
                     EDSDK.EdsRelease(image)
-                    EDSDK.EdsRelease(addr)
                 End Try
             End If
         Loop

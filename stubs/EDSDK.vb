@@ -113,6 +113,10 @@ Public Class EDSDK
     ''' Set by a test: the next that many calls that write to the camera answer busy.
     ''' </summary>
     Public Shared Ocupada As Integer = 0
+    ''' <summary>
+    ''' Set by a test: the camera reports itself as an older model (device subtype 0).
+    ''' </summary>
+    Public Shared Antigua As Boolean = False
 
     Private Class Camara
         Public Valores As New Dictionary(Of Integer, Integer)
@@ -218,7 +222,7 @@ Public Class EDSDK
 
     Public Shared Function EdsGetDeviceInfo(ByVal inCameraRef As IntPtr, ByRef outDeviceInfo As EDSDKTypes.EdsDeviceInfo) As Integer
         outDeviceInfo.szDeviceDescription = "Canon EOS (simulada)"
-        outDeviceInfo.DeviceSubType = 1
+        outDeviceInfo.DeviceSubType = If(Antigua, 0, 1)
         Return EDSDKErrors.EDS_ERR_OK
     End Function
 

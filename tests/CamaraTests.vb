@@ -63,6 +63,19 @@ Public Class CamaraTests
     End Sub
 
     <Fact>
+    Public Sub UnaSesionQueNoSeAbreBienSeAvisa()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("camara"))
+                      Dim avisos As New List(Of String)
+                      AddHandler f.InfoTextBox.TextChanged, Sub() avisos.Add(f.InfoTextBox.Text)
+                      ' La cámara responde ocupada al guardar en el ordenador al abrir la sesión
+                      EDSDK.Ocupada = 1
+                      Llamar(f, "btConectarCamara_Click")
+                      Esperar(Function() avisos.Contains(f.RM.GetString("String08") & " 129"))
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ElComboCambiaLaCamaraYSigueSusCambios()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
@@ -75,14 +88,22 @@ Public Class CamaraTests
                   End Sub)
     End Sub
 
-    <Fact>
-    Public Sub UnaOrdenConLaCamaraOcupadaSeRepite()
+    ''' <summary>
+    ''' On a current camera and on an older one, whose orders go between a lock and an unlock.
+    ''' </summary>
+    <Theory>
+    <InlineData(False, 5, "16", &H48)>
+    <InlineData(True, 4, "11", &H40)>
+    Public Sub UnaOrdenConLaCamaraOcupadaSeRepite(ByVal antigua As Boolean, ByVal indice As Integer, ByVal texto As String, ByVal valor As Integer)
         EnVentana(Sub()
-                      Dim f As frmPrincipal = Conectada(CarpetaNueva("camara"))
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("camara"))
+                      EDSDK.Antigua = antigua
+                      Llamar(f, "btConectarCamara_Click")
+                      Esperar(Function() f.AvCmb.Text <> "" And f.AvCmb.Text <> texto)
                       EDSDK.Ocupada = 2
-                      f.AvCmb.SelectedIndex = 5
+                      f.AvCmb.SelectedIndex = indice
                       Llamar(f, "AvCmb_SelectionChangeCommitted", f.AvCmb, EventArgs.Empty)
-                      Esperar(Function() f.AvCmb.Text = "16" And ValorEnCamara(1029) = &H48)
+                      Esperar(Function() f.AvCmb.Text = texto And ValorEnCamara(1029) = valor)
                       Assert.Equal(0, EDSDK.Ocupada)
                   End Sub)
     End Sub
@@ -151,6 +172,12 @@ Public Class CamaraTests
                       Assert.False(f.LiveViewRunning)
                       Assert.Null(f.Imagen.Image)
                       Assert.Equal(0, ValorEnCamara(1280) And 2)
+                      Esperar(Function() Not CType(Campo(f, "LVThread"), Threading.Thread).IsAlive)
+                      ' Al desconectar con el visor en marcha, el visor para antes que la cámara
+                      f.btLiveView.Checked = True
+                      Esperar(Function() f.Imagen.Image IsNot Nothing)
+                      Llamar(f, "btConectarCamara_Click")
+                      Assert.False(f.LiveViewRunning Or f.btLiveView.Checked)
                       Esperar(Function() Not CType(Campo(f, "LVThread"), Threading.Thread).IsAlive)
                   End Sub)
     End Sub
