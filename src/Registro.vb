@@ -9,8 +9,8 @@ Public Class Registro
     ''' </summary>
     Public KeyPath As String = "Software\MacrofotografiaCanon"
     ''' <summary>
-    ''' Holds whichever key was opened last. The save opens it writable and the load opens it
-    ''' read-only.
+    ''' Holds whichever key was opened last. The save opens it writable and closes it; the load
+    ''' opens it read-only.
     ''' </summary>
     Public key As RegistryKey
     Public PasosMotor As Integer
@@ -142,6 +142,8 @@ Public Class Registro
             key.SetValue("ModoDebug", ModoDebug.ToString, RegistryValueKind.String)
         Catch ex As Exception
             MsgBox(frmPrincipal.RM.GetString("String60") & vbNewLine & ex.Message)
+        Finally
+            If key IsNot Nothing Then key.Close()
         End Try
     End Sub
 

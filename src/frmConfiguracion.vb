@@ -4,16 +4,17 @@ Public Class frmConfiguracion
         ' The list index is stored, not the step count, and Load restores it by index, so the
         ' order of the listaPasos items must not change.
         frmPrincipal.cfg.PasosMotor = listaPasos.SelectedIndex
-        frmPrincipal.cfg.PasosHusillo = edRecorridoVarilla.Text
-        frmPrincipal.cfg.DientesRueda = edDientesRueda.Text
-        frmPrincipal.cfg.TiempoEstabilizacion = edTEstabilizacion.Text
+        ' A text box that holds no number keeps the value saved before.
+        If IsNumeric(edRecorridoVarilla.Text) Then frmPrincipal.cfg.PasosHusillo = edRecorridoVarilla.Text
+        If IsNumeric(edDientesRueda.Text) Then frmPrincipal.cfg.DientesRueda = edDientesRueda.Text
+        If IsNumeric(edTEstabilizacion.Text) Then frmPrincipal.cfg.TiempoEstabilizacion = edTEstabilizacion.Text
 
         ' Engine codes are 1 unipolar, 2 bipolar A, 3 bipolar B, 4 StackShot. Load maps any other
         ' stored value to StackShot.
         frmPrincipal.cfg.EngineType = IIf(rbUnipolar.Checked, 1, IIf(rbBipolarA.Checked, 2, IIf(rbBipolarB.Checked, 3, 4)))
 
         frmPrincipal.cfg.PathFotos = edPathFotos.Text
-        frmPrincipal.cfg.NumFoto = edNumFoto.Text
+        If IsNumeric(edNumFoto.Text) Then frmPrincipal.cfg.NumFoto = edNumFoto.Text
         frmPrincipal.cfg.LiveViewModo = IIf(rbLiveViewAuto.Checked, 1, 2)
         ' This value comes from the main form's button, not from this dialog.
         frmPrincipal.cfg.Fotografia = frmPrincipal.btFotografia.Checked

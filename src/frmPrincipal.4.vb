@@ -217,22 +217,25 @@ Partial Public Class frmPrincipal
             Log("Finalizada comunicación con SDK Canon")
 
             cfg.PasosMotor = frmConfiguracion.listaPasos.SelectedIndex
-            ' If a text box holds a value that cannot be converted, the exception skips every
-            ' later setting and GuardarConfiguracion. The empty Catch hides this.
-            cfg.PasosHusillo = frmConfiguracion.edRecorridoVarilla.Text
-            cfg.DientesRueda = frmConfiguracion.edDientesRueda.Text
+            ' A text box that holds no number keeps the value saved before, so the other settings
+            ' are still saved.
+            If IsNumeric(frmConfiguracion.edRecorridoVarilla.Text) Then cfg.PasosHusillo = frmConfiguracion.edRecorridoVarilla.Text
+            If IsNumeric(frmConfiguracion.edDientesRueda.Text) Then cfg.DientesRueda = frmConfiguracion.edDientesRueda.Text
 
-            cfg.TiempoEstabilizacion = frmConfiguracion.edTEstabilizacion.Text
+            If IsNumeric(frmConfiguracion.edTEstabilizacion.Text) Then cfg.TiempoEstabilizacion = frmConfiguracion.edTEstabilizacion.Text
 
             cfg.Grados = listaGrados.SelectedIndex
-            cfg.Fotogramas = edFotogramas.Text
+            If IsNumeric(edFotogramas.Text) Then cfg.Fotogramas = edFotogramas.Text
             cfg.Giro = btAntihorario.Checked
             cfg.Fotografia = btFotografia.Checked
 
             cfg.PathFotos = frmConfiguracion.edPathFotos.Text
             ' Keeps the larger of the next number after the last image and the user's value. For
-            ' example, numImagenFin 120 and field 100 save 121.
-            If numImagenFin + 1 > CInt(frmConfiguracion.edNumFoto.Text) Then
+            ' example, numImagenFin 120 and field 100 save 121. A field that holds no number counts
+            ' as the value saved before.
+            If Not IsNumeric(frmConfiguracion.edNumFoto.Text) Then
+                cfg.NumFoto = Math.Max(numImagenFin + 1, cfg.NumFoto)
+            ElseIf numImagenFin + 1 > CInt(frmConfiguracion.edNumFoto.Text) Then
                 cfg.NumFoto = numImagenFin + 1
             Else
                 cfg.NumFoto = frmConfiguracion.edNumFoto.Text
@@ -318,14 +321,15 @@ Partial Public Class frmPrincipal
             End If
 
             ' The photo is reloaded from nomFotoActual on every resize and disposed after drawing,
-            ' so the file must still exist.
-            If Not IsNothing(ImagenOriginal.Image) And Not nomFotoActual = "" And Not Me.WindowState = FormWindowState.Minimized Then
+            ' so the file must still exist. A window with no room left for the preview skips it.
+            If Not IsNothing(ImagenOriginal.Image) And Not nomFotoActual = "" And Not Me.WindowState = FormWindowState.Minimized And Me.Width > 441 And Me.Height > 106 Then
 
                 ''la version anterior (a la siguiente línea), esta dando errores de 'out of memory' en redimensionados agresivos de la ventana
                 ''    no se debe a desbordamiento de memoria, seguramente se deban a exceder el tiempo de espera...
 
                 ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(nomFotoActual)))
 
+                If Not IsNothing(Imagen.Image) Then Imagen.Image.Dispose()
                 Imagen.Image = Nothing
                 Dim nuevoAnchoVentana As Integer = Me.Width - 441
                 Dim nuevoAltoVentana As Integer = Me.Height - 106
@@ -371,7 +375,7 @@ Partial Public Class frmPrincipal
 
                 End If
 
-                g.FillRectangle(New SolidBrush(Color.Black), 0, 0, nuevoAnchoVentana, nuevoAltoVentana)
+                g.FillRectangle(Brushes.Black, 0, 0, nuevoAnchoVentana, nuevoAltoVentana)
                 g.DrawImage(ImagenOriginal.Image, nuevoIX, nuevoIY, nuevoAnchoImagen, nuevoAltoImagen)
                 g.Dispose()
                 ImagenOriginal.Image.Dispose()
@@ -597,7 +601,7 @@ Partial Public Class frmPrincipal
                     UP200.Value - _
                     UP500.Value
 
-            If mTotal > dbPosIni And btIrIni.Enabled Then
+            If mTotal <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False

@@ -45,7 +45,7 @@ Partial Public Class frmPrincipal
             ' unchanged, the nested call finds the sum back at dbPosAnt and sends no steps.
             UP05.Value = UP05Ant 'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -81,7 +81,7 @@ Partial Public Class frmPrincipal
         Else
             UP10.Value = UP10Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -118,7 +118,7 @@ Partial Public Class frmPrincipal
         Else
             UP20.Value = UP20Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -155,7 +155,7 @@ Partial Public Class frmPrincipal
         Else
             UP50.Value = UP50Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -192,7 +192,7 @@ Partial Public Class frmPrincipal
         Else
             UP100.Value = UP100Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -229,7 +229,7 @@ Partial Public Class frmPrincipal
         Else
             UP200.Value = UP200Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -265,7 +265,7 @@ Partial Public Class frmPrincipal
         Else
             UP500.Value = UP500Ant   'Si el usuario visualiza que no hay movimiento, restaura el valor anterior
             PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
-            If PosicionActual > dbPosIni And btIrIni.Enabled Then
+            If PosicionActual <> dbPosIni And btIrIni.Enabled Then
                 btSetFin.Enabled = True
             Else
                 btSetFin.Enabled = False
@@ -355,10 +355,9 @@ Partial Public Class frmPrincipal
         End If
 
         ' StackShot moves go out as one command and skip the stepping loop, so mIndice is left
-        ' untouched. This path returns 1 whatever StackShot_Move returns.
+        ' untouched. This path returns what StackShot_Move returns.
         If cfg.EngineType = 4 Then
-            StackShot_Move(Pasos, Sentido)
-            Return 1
+            Return StackShot_Move(Pasos, Sentido)
         End If
 
         Try
@@ -487,7 +486,8 @@ Partial Public Class frmPrincipal
     End Sub
 
     ''' <summary>
-    ''' Sends one 13-byte move command; returns 2 only when an exception is thrown.
+    ''' Sends one 13-byte move command; returns 2 when an exception is thrown or the write stays
+    ''' short after one retry.
     ''' </summary>
     Private Function StackShot_Move(ByVal Pasos As Integer, ByVal Sentido As Integer)
         Dim BytesEscritos As Integer
@@ -549,15 +549,18 @@ Partial Public Class frmPrincipal
 
             Call FT_Write_Bytes(FT_Handle, bytes(0), totalbytes, BytesEscritos)
 
-            ' One retry after reopening the device and a 200 ms pause. A second short write only
-            ' shows a message, and the function still returns 1.
+            ' One retry after reopening the device and a 200 ms pause. A second short write shows
+            ' a message and returns 2, as the rail did not move.
             If totalbytes <> BytesEscritos Then
                 MessageBox.Show(RM.GetString("String09"))
                 Call cerrarUSB()
                 Call abrirUSB()
                 Call PausaMS(200)
                 Call FT_Write_Bytes(FT_Handle, bytes(0), totalbytes, BytesEscritos)
-                If totalbytes <> BytesEscritos Then MessageBox.Show(RM.GetString("String10"))
+                If totalbytes <> BytesEscritos Then
+                    MessageBox.Show(RM.GetString("String10"))
+                    Return 2
+                End If
 
             End If
 

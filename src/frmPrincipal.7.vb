@@ -116,7 +116,7 @@ Partial Public Class frmPrincipal
                         End If
 
                         ' Actualizo pasos dados en esta fotografía
-                        edPasos.Text = Format(f * p, "00000000") : edPasos.Refresh()
+                        edPasos.Text = Format((f - 1) * pasosFot + p, "00000000") : edPasos.Refresh()
                     Next
                 End If
 
@@ -439,7 +439,7 @@ Partial Public Class frmPrincipal
                                         RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & ".jpg" & vbCrLf &
                                         String.Format("{0:00}:{1:00}:{2:00}.{3:00}",
                                                       tiempoTrans.Hours, tiempoTrans.Minutes,
-                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds / 10)
+                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds \ 10)
 
                         ' Añado a frmResumen
                         Dim apilado As New frmResumen.Apilados
@@ -509,7 +509,7 @@ Partial Public Class frmPrincipal
                                         RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & ".jpg" & vbCrLf &
                                         String.Format("{0:00}:{1:00}:{2:00}.{3:00}",
                                                       tiempoTrans.Hours, tiempoTrans.Minutes,
-                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds / 10)
+                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds \ 10)
 
                         ' Añado a frmResumen
                         Dim apilado As New frmResumen.Apilados
@@ -608,7 +608,7 @@ Partial Public Class frmPrincipal
                         ' folder, and 33333333 becomes the output name. None of them may appear
                         ' anywhere else in the template.
                         File.AppendAllText(System.IO.Path.GetTempPath() & "ZereneStacker.xml",
-                                           xmlZerene.Replace("11111111", (frmConfiguracion.edZereneMetodo.SelectedIndex + 1).ToString).Replace("22222222", cfg.PathFotos).Replace("33333333", fichApilado))
+                                           xmlZerene.Replace("11111111", (frmConfiguracion.edZereneMetodo.SelectedIndex + 1).ToString).Replace("22222222", Security.SecurityElement.Escape(cfg.PathFotos)).Replace("33333333", fichApilado))
 
                         ' Apilar
                         Shell(cmdLine, AppWinStyle.MinimizedNoFocus, True)
@@ -645,7 +645,7 @@ Partial Public Class frmPrincipal
                                         RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & ".jpg" & vbCrLf &
                                         String.Format("{0:00}:{1:00}:{2:00}.{3:00}",
                                                       tiempoTrans.Hours, tiempoTrans.Minutes,
-                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds / 10)
+                                                      tiempoTrans.Seconds, tiempoTrans.Milliseconds \ 10)
 
                         ' Añado a frmResumen
                         Dim apilado As New frmResumen.Apilados

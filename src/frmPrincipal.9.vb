@@ -105,8 +105,9 @@ Partial Public Class frmPrincipal
         End If
 
         ' Steps per frame, rounded up so that the frames reach the end position. For example, a
-        ' range of 1000 steps with 30 frames gives Ceiling(33.33) = 34.
-        numPasosTotales = Math.Ceiling((dbPosFin - dbPosIni) / numFotos)
+        ' range of 1000 steps with 30 frames gives Ceiling(33.33) = 34. The range counts the same
+        ' whichever side of the start the end lies, and an empty range takes the smallest step, 1.
+        numPasosTotales = Math.Max(Math.Ceiling(Math.Abs(dbPosFin - dbPosIni) / numFotos), 1)
         If numPasosTotales > 3600 Then
             MessageBox.Show(RM.GetString("String47"))
             Exit Sub
@@ -116,7 +117,7 @@ Partial Public Class frmPrincipal
         ' 3600 entries, the limit checked above.
         listaGrados.SelectedIndex = numPasosTotales - 1
 
-        numGrados = (dbPosFin - dbPosIni) * ((pasosHusillo / dientesRueda / 360) * listaGrados.Items.Item(0))
+        numGrados = Math.Abs(dbPosFin - dbPosIni) * ((pasosHusillo / dientesRueda / 360) * listaGrados.Items.Item(0))
         numPasosPorGrado = (pasosHusillo / dientesRueda / 360) * listaGrados.Items.Item(listaGrados.SelectedIndex)
 
         gradosVuelta = (pasosHusillo / dientesRueda / 360) * listaGrados.Items.Item(listaGrados.SelectedIndex) * numFotos
@@ -346,7 +347,7 @@ Partial Public Class frmPrincipal
                             End If
                         End If
 
-                        edPasos.Text = Format(cFotosTotales + cFotoActual * i, "00000000")
+                        edPasos.Text = Format(cFotosTotales + (cFotoActual - 1) * pasosImg + i, "00000000")
                         edPasos.Refresh()
 
                     Next i
@@ -398,6 +399,8 @@ Partial Public Class frmPrincipal
     Private Sub Imagen_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Imagen.MouseDown
         If e.Button = MouseButtons.Left Then
             RectPuntoRecorte = e.Location
+            ' A new selection starts empty, so a click without a drag leaves no crop.
+            RectRecorte = New Rectangle(e.Location, Size.Empty)
             RealizarRecorte = True ' Posibilidad de recorte
             VisualizaRecorte = False
             Imagen.Invalidate() ' Borrado

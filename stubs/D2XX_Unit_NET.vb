@@ -19,6 +19,11 @@ Public Module D2XX_Unit_NET
     ''' </summary>
     Public ReadOnly FicheroLogMotor As String = Path.GetTempPath() & "D2XX_Motor.log"
 
+    ''' <summary>
+    ''' Set by a test to unplug the motor: writes then take no bytes.
+    ''' </summary>
+    Public Desconectado As Boolean = False
+
     Public Function FT_GetNumberOfDevices(ByRef numDispositivos As Integer, ByVal buffer As String, ByVal flags As Integer) As Integer
         numDispositivos = 1
         Return FT_OK
@@ -45,6 +50,8 @@ Public Module D2XX_Unit_NET
     ''' Takes the first byte by reference and the count, as the driver does, and writes them all.
     ''' </summary>
     Public Function FT_Write_Bytes(ByVal handle As Integer, ByRef buffer As Byte, ByVal numBytes As Integer, ByRef bytesEscritos As Integer) As Integer
+        bytesEscritos = 0
+        If Desconectado Then Return FT_OK
         Dim linea As New System.Text.StringBuilder
         For i As Integer = 0 To numBytes - 1
             If i > 0 Then linea.Append(" ")

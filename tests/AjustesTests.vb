@@ -30,6 +30,7 @@ Public Class AjustesTests
                       CType(Campo(conf, "_rbStackShot"), RadioButton).Checked = True
                       conf.edDirHelicon.Text = "/opt/helicon"
                       conf.edTamSalida.SelectedIndex = 1
+                      conf.edTEstabilizacion.Text = ""
                       conf.Close()
                       Dim clave As RegistryKey = Registry.CurrentUser.OpenSubKey(ClavePruebas)
                       Assert.Equal("4", clave.GetValue("PasosMotor"))
@@ -37,6 +38,7 @@ Public Class AjustesTests
                       Assert.Equal("/opt/helicon", clave.GetValue("HeliconDir"))
                       Assert.Equal("1/2", clave.GetValue("TamSalida"))
                       Assert.Equal("2", clave.GetValue("LiveViewModo"))
+                      Assert.Equal("0", clave.GetValue("TiempoEstabilizacion"))
                   End Sub)
     End Sub
 

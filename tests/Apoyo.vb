@@ -171,6 +171,8 @@ Public Module Apoyo
         frmPrincipal.m_cmbTbl.Clear()
         EDSDK.SinCamara = False
         EDSDK.Ocupada = 0
+        EDSDK.Antigua = False
+        D2XX_Unit_NET.Desconectado = False
         Global.Macrofotografia.My.MyProject.Forms.frmPrincipal = Nothing
         Global.Macrofotografia.My.MyProject.Forms.frmConfiguracion = Nothing
     End Sub

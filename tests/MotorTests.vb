@@ -24,6 +24,21 @@ Public Class MotorTests
     End Sub
 
     <Fact>
+    Public Sub UnMovimientoStackShotQueNoLlegaDevuelveLaCaja()
+        EnVentana(Sub()
+                      Dim f As frmPrincipal = Principal(CarpetaNueva("motor"))
+                      frmPrincipal.cfg.EngineType = 4
+                      D2XX_Unit_NET.Desconectado = True
+                      ' El reintento vuelve a abrir el motor y a comprobar la licencia; con dos
+                      ' avisos (el reintento también falla) el carril sigue donde estaba
+                      CerrarAlMostrar(f.frmLic)
+                      Assert.Equal(2, ResponderMensajes(DialogResult.OK, Sub() f.UP01.Value = 2))
+                      Assert.Equal(0D, f.UP01.Value)
+                      Assert.Equal(Format(0, "##,##0.0000000"), f.lbPosAct.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LasCajasSumanSusPasosYUnRetrocesoInvierteElSentido()
         EnVentana(Sub()
                       Dim f As frmPrincipal = Principal(CarpetaNueva("motor"))
@@ -96,20 +111,27 @@ Public Class MotorTests
                   End Sub)
     End Sub
 
-    <Fact>
-    Public Sub UsarValoresRepartePasosEntreFotogramas()
+    ''' <summary>
+    ''' An end after the start, one before it and one on it.
+    ''' </summary>
+    <Theory>
+    <InlineData(-1, 10)>
+    <InlineData(1, 10)>
+    <InlineData(0, 0)>
+    Public Sub UsarValoresRepartePasosEntreFotogramas(ByVal sentido As Integer, ByVal indice As Integer)
         EnVentana(Sub()
                       Dim f As frmPrincipal = Principal(CarpetaNueva("motor"))
                       Llamar(f, "btSetIni_Click")
-                      f.UP100.Value = -100
-                      f.UP01.Value = -1
+                      f.UP100.Value = 100 * sentido
+                      f.UP01.Value = sentido
                       Llamar(f, "btSetFin_Click")
                       Llamar(f, "btIrIni_Click")
                       f.edFotogramas.Text = "10"
                       Llamar(f, "btUsarValores_Click")
-                      ' 101 pasos en 10 fotogramas: 11 pasos por fotograma (1.8 × 11 = 19.8 grados)
-                      Assert.Equal(10, f.listaGrados.SelectedIndex)
-                      Assert.Equal(19.8, CDbl(f.listaGrados.SelectedItem), 6)
+                      ' 101 pasos en 10 fotogramas: 11 pasos por fotograma (1.8 × 11 = 19.8 grados);
+                      ' sin recorrido, el paso más pequeño
+                      Assert.Equal(indice, f.listaGrados.SelectedIndex)
+                      Assert.Equal(1.8 * (indice + 1), CDbl(f.listaGrados.SelectedItem), 6)
                       Assert.Equal("10", f.edFotogramas.Text)
                   End Sub)
     End Sub

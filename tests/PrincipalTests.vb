@@ -71,8 +71,11 @@ Public Class PrincipalTests
                       Directory.CreateDirectory(Path.Combine(carpeta, "tmp"))
                       f.edFotogramas.Value = 37
                       f.btAntihorario.Checked = True
+                      ' Una caja vacía en los ajustes guarda el valor de antes, y el resto se guarda
+                      Global.Macrofotografia.My.MyProject.Forms.frmConfiguracion.edTEstabilizacion.Text = ""
                       f.Close()
                       Dim clave As RegistryKey = Registry.CurrentUser.OpenSubKey(ClavePruebas)
+                      Assert.Equal("0", clave.GetValue("TiempoEstabilizacion"))
                       Assert.Equal("37", clave.GetValue("Fotogramas"))
                       Assert.Equal("True", clave.GetValue("Giro"))
                       Assert.Equal(carpeta, clave.GetValue("PathFotos"))
