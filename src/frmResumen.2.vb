@@ -200,9 +200,12 @@ Partial Public Class frmResumen
         myImageCodecInfo = GetEncoderInfo("image/jpeg")
 
         ' RotateFlip changes the passed image in place. Rotate180FlipX is the same as a vertical
-        ' flip.
+        ' flip, and with the horizontal flip after it the image is turned 180 degrees, as the
+        ' preview and the crop show it. (libgdiplus crashes on a single 180-degree turn of a
+        ' 24-bit bitmap that has been drawn on.)
         If frmPrincipal.cfg.InvertirImagenes Then
             image.RotateFlip(RotateFlipType.Rotate180FlipX)
+            image.RotateFlip(RotateFlipType.RotateNoneFlipX)
         End If
 
         Using fichero As IO.Stream = IO.File.Create(fileName)

@@ -108,8 +108,10 @@ Partial Public Class frmResumen
         Try
             ' The photo is reloaded from disk on every resize, but only when one is already shown
             ' and the window is not minimized.
-            If Not IsNothing(ImagenOriginal.Image) And Not (nomFotoActual = "") And Me.WindowState <> FormWindowState.Minimized Then
+            ' A window with no room left for the preview skips it.
+            If Not IsNothing(ImagenOriginal.Image) And Not (nomFotoActual = "") And Me.WindowState <> FormWindowState.Minimized And Me.Width > 441 And Me.Height > 106 Then
                 ImagenOriginal.Image = New System.Drawing.Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(nomFotoActual)))
+                If Not IsNothing(Imagen.Image) AndAlso Imagen.Image IsNot bm Then Imagen.Image.Dispose()
                 Imagen.Image = Nothing
                 PresentaFotoAjustada(nomFotoActual)
             End If

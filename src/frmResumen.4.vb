@@ -388,7 +388,7 @@ Partial Public Class frmResumen
                     ' not every photo is checked), stacker parameters, file name and time. The
                     ' time is hours, minutes, seconds and hundredths: 1 h 2 min 3 s 450 ms gives
                     ' 01:02:03.45, and days are not shown.
-                    tmpImagen_p = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotal_p, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & "_" & sufijoApiladoHelicon & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApilado_p.Hours, tiempoApilado_p.Minutes, tiempoApilado_p.Seconds, tiempoApilado_p.Milliseconds / 10)
+                    tmpImagen_p = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotal_p, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & "_" & sufijoApiladoHelicon & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApilado_p.Hours, tiempoApilado_p.Minutes, tiempoApilado_p.Seconds, tiempoApilado_p.Milliseconds \ 10)
                     colApilado = New Apilados
                     With colApilado
                         .lbApilado = salida_p
@@ -469,7 +469,7 @@ Partial Public Class frmResumen
                     End With
 
                     desplazamientoTotalCzp = Convert.ToDouble(frmPrincipal.edDesplazamiento.Text) * ListaFotos.CheckedIndices.Count
-                    tmpImagenCzp = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotalCzp, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & "_" & sufijoApiladoCombineZP & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApiladoCZP.Hours, tiempoApiladoCZP.Minutes, tiempoApiladoCZP.Seconds, tiempoApiladoCZP.Milliseconds / 10)
+                    tmpImagenCzp = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotalCzp, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & "_" & sufijoApiladoCombineZP & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApiladoCZP.Hours, tiempoApiladoCZP.Minutes, tiempoApiladoCZP.Seconds, tiempoApiladoCZP.Milliseconds \ 10)
                     colApiladoCZP = New Apilados
                     With colApiladoCZP
                         .lbApilado = salidaCzp
@@ -570,7 +570,7 @@ Partial Public Class frmResumen
                     ' so the first entry gives 1. 22222222 gets the photos folder and 33333333 the
                     ' output name without extension. Replace acts on every occurrence, so each
                     ' placeholder must appear in the template only where it is meant.
-                    File.AppendAllText(System.IO.Path.GetTempPath & "ZereneStacker.xml", FicheroPilas.Replace("11111111", (edZereneMetodo.SelectedIndex + 1).ToString).Replace("22222222", frmPrincipal.cfg.PathFotos).Replace("33333333", ficherodestinoZerene))
+                    File.AppendAllText(System.IO.Path.GetTempPath & "ZereneStacker.xml", FicheroPilas.Replace("11111111", (edZereneMetodo.SelectedIndex + 1).ToString).Replace("22222222", Security.SecurityElement.Escape(frmPrincipal.cfg.PathFotos)).Replace("33333333", ficherodestinoZerene))
 
                     If mCancelar = True Then
                         Exit Sub
@@ -607,7 +607,7 @@ Partial Public Class frmResumen
                     End With
 
                     desplazamientoTotalZerene = Convert.ToDouble(frmPrincipal.edDesplazamiento.Text) * ListaFotos.CheckedIndices.Count
-                    tmpImagenZerene = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotalZerene, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & "_" & sufijoApiladoZerene & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApiladoZerene.Hours, tiempoApiladoZerene.Minutes, tiempoApiladoZerene.Seconds, tiempoApiladoZerene.Milliseconds / 10)
+                    tmpImagenZerene = ListaFotos.CheckedIndices.Count.ToString & vbCrLf & frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & Format(desplazamientoTotalZerene, "##,##0.0000000") & " mm" & vbCrLf & frmPrincipal.cfg.PathFotos & vbCrLf & IIf(Not (ListaFotos.CheckedIndices.Count = ListaFotos.Items.Count), "Several", RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg") & vbCrLf & salidaAlineacion & vbCrLf & RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & "_" & sufijoApiladoZerene & ".jpg" & vbCrLf & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tiempoApiladoZerene.Hours, tiempoApiladoZerene.Minutes, tiempoApiladoZerene.Seconds, tiempoApiladoZerene.Milliseconds \ 10)
                     colApiladoZerene = New Apilados
                     With colApiladoZerene
                         .lbApilado = salidaZerene

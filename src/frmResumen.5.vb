@@ -67,6 +67,7 @@ Partial Public Class frmResumen
     End Sub
 
     Private Sub ListaApilados_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles ListaApilados.MouseUp
+        If ListaApilados.SelectedItems.Count = 0 Then Exit Sub
         Try
 
             btFiltros.Enabled = False
@@ -80,8 +81,7 @@ Partial Public Class frmResumen
 
             ' LISTSEL is 1-based. The list item is read at LISTSEL - 1, while colApilados and
             ' numApilado use LISTSEL itself, and AplicarFiltros reads the item back at numApilado
-            ' - 1. With nothing selected LISTSEL stays 0, this lookup throws, the catch reports it
-            ' and btFiltros stays disabled.
+            ' - 1. A release with nothing selected has already left above.
             Dim Foto As String = frmPrincipal.cfg.PathFotos & "\" & ListaApilados.Items(LISTSEL - 1).Text
             frmPrincipal.fichUltimoApilado = Foto
             PresentaFotoAjustada(Foto)
@@ -151,7 +151,7 @@ Partial Public Class frmResumen
 
     Public Sub AplicarFiltros()
         If Not IsNothing(ImagenOriginal.Image) Then
-            ImagenOriginal.Dispose()
+            ImagenOriginal.Image.Dispose()
         End If
         GC.Collect()
 
@@ -192,7 +192,7 @@ Partial Public Class frmResumen
                 ' fills the canvas.
                 g.TranslateTransform(-Ancho + 1, -Alto + 1)
             End If
-            g.FillRectangle(New SolidBrush(Color.Black), 0, 0, Ancho, Alto)
+            g.FillRectangle(Brushes.Black, 0, 0, Ancho, Alto)
 
             g.DrawImage(ImagenOriginal.Image, X, Y, AnchoVisual, AltoVisual)
             g.Dispose()
@@ -410,6 +410,14 @@ Partial Public Class frmResumen
         'Variables a utilizar en los bucles
         Dim posX As Integer
         Dim posY As Integer
+
+        ' The photo comes in b. When no filter before this one drew it into bm, it is drawn there
+        ' first.
+        If b IsNot bm Then
+            Dim gb As Graphics = Graphics.FromImage(bm)
+            gb.DrawImage(b, 0, 0, b.Width, b.Height)
+            gb.Dispose()
+        End If
 
         ' Each pixel is pushed away from its right neighbour. The last column and last row have no
         ' such neighbour and are skipped. Columns run left to right and only posX is written, so

@@ -32,6 +32,7 @@ Partial Public Class frmResumen
         Dim Ancho As Integer
         Dim Alto As Integer
         Try
+            If Not IsNothing(ImagenOriginal.Image) Then ImagenOriginal.Image.Dispose()
             ImagenOriginal.Image = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(fichImagen)))
             Ancho = Me.Width - 441
             Alto = Me.Height - 106
@@ -63,6 +64,8 @@ Partial Public Class frmResumen
             ' hide the class fields of the same name.
             X = Convert.ToInt32((Ancho - AnchoAux) / 2)
             Y = Convert.ToInt32((Alto - AltoAux) / 2)
+            ' The bitmap shown before goes, unless it is the filters' bm, which they draw into again.
+            If Not IsNothing(Imagen.Image) AndAlso Imagen.Image IsNot bm Then Imagen.Image.Dispose()
             Imagen.Image = New Bitmap(Ancho, Alto, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
             Dim g2 As Graphics
             g2 = Graphics.FromImage(Imagen.Image)
@@ -73,7 +76,7 @@ Partial Public Class frmResumen
                 g2.TranslateTransform(-Ancho + 1, -Alto + 1)
             End If
             ' Black fills the bands left around the scaled photo.
-            g2.FillRectangle(New SolidBrush(Color.Black), 0, 0, Ancho, Alto)
+            g2.FillRectangle(Brushes.Black, 0, 0, Ancho, Alto)
             g2.DrawImage(ImagenOriginal.Image, X, Y, AnchoAux, AltoAux)
             g2.Dispose()
             ' The source bitmap is only needed for drawing.
@@ -139,7 +142,7 @@ Partial Public Class frmResumen
         End If
         If btCuadricula.Checked And btFiltros.Checked Then
             Dim g As Graphics = e.Graphics
-            Dim pn As New Pen(Color.Green, 1)
+            Dim pn As Pen = Pens.Green
             ' The grid uses the class fields Ancho and Alto, not the locals of
             ' PresentaFotoAjustada. An 800x600 area gives steps of 67 and 75: 11 vertical lines
             ' and 7 horizontal lines.
@@ -228,6 +231,7 @@ Partial Public Class frmResumen
                         Yaux = (Alto - AltoAux) / 2
                     End If
                     Dim RectAuxRenormalizado As New Rectangle(Xaux, Yaux, AnchoAux, AltoAux)
+                    If Not IsNothing(Imagen.Image) AndAlso Imagen.Image IsNot bm Then Imagen.Image.Dispose()
                     Imagen.Image = New Bitmap(Ancho, Alto, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Dim g2 As Graphics
                     g2 = Graphics.FromImage(Imagen.Image)
@@ -235,7 +239,7 @@ Partial Public Class frmResumen
                         g2.RotateTransform(180)
                         g2.TranslateTransform(-Ancho + 1, -Alto + 1)
                     End If
-                    g2.FillRectangle(New SolidBrush(Color.Black), 0, 0, Ancho, Alto)
+                    g2.FillRectangle(Brushes.Black, 0, 0, Ancho, Alto)
                     ' Only the RectAux part of the source is scaled into the centred target
                     ' rectangle.
                     g2.DrawImage(ImagenOriginal.Image, RectAuxRenormalizado, RectAux, GraphicsUnit.Pixel)

@@ -303,7 +303,7 @@ Public Class frmSubApilado
             ' edSubapiladoValor images. The next start moves on by the size minus the overlap.
             ' With images 1 to 25, size 10 and overlap 6, the step is 4 and the groups are 1-10,
             ' 5-14, 9-18, 13-22 and 17-25. The last one is clamped to numImagenFin, so five
-            ' sub-stacks are made.
+            ' sub-stacks are made. An overlap as large as the group still moves on one image.
             Do While i <= LongitudAtt And Not bCancelar
                 '''' APILADO ''''
                 ' Apilar imgIni..imgFin
@@ -407,6 +407,7 @@ Public Class frmSubApilado
                             frmPrincipal.SaveJpegWithCompressionSetting(bmp, pathTmp & "\" & RM.GetString("String01") & Format(MayorNumFich, "000000") & ".jpg", 100)
                             bmp.Dispose()
                             g.Dispose()
+                            imagen.Dispose()
                             GC.Collect()
                             GC.WaitForPendingFinalizers()
                         End If
@@ -474,6 +475,7 @@ Public Class frmSubApilado
                                 ' RectRecorte is not applied to it.
                                 frmPrincipal.SaveJpegWithCompressionSetting(RecorteBitmap, pathTmp & "\" & RM.GetString("String01") & Format(MayorNumFich, "000000") & ".jpg", 100)
                             End If
+                            RecorteBitmap.Dispose()
                             GC.Collect()
                             GC.WaitForPendingFinalizers()
                         End If
@@ -627,7 +629,7 @@ Public Class frmSubApilado
                                 ' task code (1 for PMax, 2 for DMap), 22222222 takes the output
                                 ' folder and 33333333 takes the output name without extension. The
                                 ' existence check below expects Fich1 plus ".jpg" in PathFotos.
-                                File.AppendAllText(Path.GetTempPath() & "ZereneStacker.xml", ZereneScript.Replace("11111111", "1").Replace("22222222", cfg.PathFotos).Replace("33333333", Fich1))
+                                File.AppendAllText(Path.GetTempPath() & "ZereneStacker.xml", ZereneScript.Replace("11111111", "1").Replace("22222222", Security.SecurityElement.Escape(cfg.PathFotos)).Replace("33333333", Fich1))
                             Case "Zerene Stacker - Align & Stack All (DMap)"
                                 ZereneScript = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf & _
                                     "<ZereneStackerBatchScript>" & vbCrLf & _
@@ -658,7 +660,7 @@ Public Class frmSubApilado
                                     "    </Batches>" & vbCrLf & _
                                     "  </BatchQueue>" & vbCrLf & _
                                     "</ZereneStackerBatchScript>" & vbCrLf
-                                ZereneScript = ZereneScript.Replace("11111111", "2").Replace("22222222", cfg.PathFotos).Replace("33333333", Fich1)
+                                ZereneScript = ZereneScript.Replace("11111111", "2").Replace("22222222", Security.SecurityElement.Escape(cfg.PathFotos)).Replace("33333333", Fich1)
                                 ' For DMap the three numeric fields go into the depth map
                                 ' settings: contrast as the percentile, radius as the estimation
                                 ' radius and smoothing as the smoothing radius.
@@ -691,16 +693,21 @@ Public Class frmSubApilado
                 End If
                 Crono.Stop()
                 Time = Crono.Elapsed
-                ' Time.Milliseconds / 10 gives hundredths of a second, so 62341 ms prints as
+                ' Time.Milliseconds \ 10 gives hundredths of a second, so 62341 ms prints as
                 ' 00:01:02.34.
-                Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", Time.Hours, Time.Minutes, Time.Seconds, Time.Milliseconds / 10))
+                Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", Time.Hours, Time.Minutes, Time.Seconds, Time.Milliseconds \ 10))
                 ''''' FIN CREACIÓN DE STACKS
-                i = i + edSubapiladoValor.Value - edSolapamientoValor.Value
+                i = i + Math.Max(edSubapiladoValor.Value - edSolapamientoValor.Value, 1)
                 Grupo = Grupo + 1
                 tsTotal = tsTotal + Time
                 '''' FIN DE APILADO
                 If imgFin = numImagenFin Then Exit Do
             Loop
+            ' A cancel that ended the loop early leaves the range unfinished.
+            If bCancelar Then
+                Me.Hide()
+                Exit Sub
+            End If
             ' Grupo is incremented after every finished group, so here it is one past the last
             ' group. After this line it equals the number of SubStack files produced, 5 in the
             ' example above.
@@ -794,6 +801,8 @@ Public Class frmSubApilado
                             Me.Hide()
                             Exit Sub
                         End If
+                        ' A final file left by an earlier run must not pass for this one.
+                        File.Delete(FicheroSalida)
                         Shell(Comando, AppWinStyle.MinimizedNoFocus, True)
                         msgApilado = RM.GetString("String17") & " " & RM.GetString("String185")
                         If bCancelar Then
@@ -825,6 +834,8 @@ Public Class frmSubApilado
                             Me.Hide()
                             Exit Sub
                         End If
+                        ' A final file left by an earlier run must not pass for this one.
+                        File.Delete(FicheroSalida)
                         Shell(Comando, AppWinStyle.MinimizedNoFocus, True)
                         msgApilado = RM.GetString("String20") & " " & RM.GetString("String185")
                         If bCancelar Then
@@ -881,7 +892,7 @@ Public Class frmSubApilado
                                     "    </Batches>" & vbCrLf & _
                                     "  </BatchQueue>" & vbCrLf & _
                                     "</ZereneStackerBatchScript>" & vbCrLf
-                                File.AppendAllText(Path.GetTempPath() & "ZereneStacker.xml", ZereneScript.Replace("11111111", "1").Replace("22222222", cfg.PathFotos).Replace("33333333", Fich1))
+                                File.AppendAllText(Path.GetTempPath() & "ZereneStacker.xml", ZereneScript.Replace("11111111", "1").Replace("22222222", Security.SecurityElement.Escape(cfg.PathFotos)).Replace("33333333", Fich1))
                             Case "Zerene Stacker - Align & Stack All (DMap)"
                                 ZereneScript = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf & _
                                     "<ZereneStackerBatchScript>" & vbCrLf & _
@@ -912,7 +923,7 @@ Public Class frmSubApilado
                                     "    </Batches>" & vbCrLf & _
                                     "  </BatchQueue>" & vbCrLf & _
                                     "</ZereneStackerBatchScript>" & vbCrLf
-                                ZereneScript = ZereneScript.Replace("11111111", "2").Replace("22222222", cfg.PathFotos).Replace("33333333", Fich1)
+                                ZereneScript = ZereneScript.Replace("11111111", "2").Replace("22222222", Security.SecurityElement.Escape(cfg.PathFotos)).Replace("33333333", Fich1)
                                 ZereneScript = ZereneScript.Replace("44444444", edApiladoContraste.Value.ToString).Replace("55555555", edApiladoHeliconRadio.Value.ToString).Replace("66666666", edApiladoHeliconSuavizado.Value.ToString)
                                 File.AppendAllText(Path.GetTempPath() & "ZereneStacker.xml", ZereneScript)
                         End Select
@@ -920,6 +931,8 @@ Public Class frmSubApilado
                             Me.Hide()
                             Exit Sub
                         End If
+                        ' A final file left by an earlier run must not pass for this one.
+                        File.Delete(FicheroSalida)
                         Shell(Comando, AppWinStyle.MinimizedNoFocus, True)
                         File.Delete(Path.GetTempPath() & "ZereneStacker.xml")
                         If Not isResumen Then
@@ -944,11 +957,11 @@ Public Class frmSubApilado
             ' Parar el cronómetro
             Crono.Stop()
             Time = Crono.Elapsed
-            Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", Time.Hours, Time.Minutes, Time.Seconds, Time.Milliseconds / 10))
+            Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", Time.Hours, Time.Minutes, Time.Seconds, Time.Milliseconds \ 10))
             ' tsTotal sums the group stacking times and the final step; image copying and resizing
             ' are not counted.
             tsTotal = tsTotal + Time
-            Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds / 10))
+            Log(RM.GetString("String30") & " " & String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds \ 10))
             BarraProgreso.Visible = False
             btCancelar.Enabled = False
             Me.Hide()
@@ -966,7 +979,7 @@ Public Class frmSubApilado
                         cfg.PathFotos & vbCrLf & _
                         RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg" & " " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg" & vbCrLf & _
                         msgApilado & vbCrLf & IIf(Not isResumen, RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & ".jpg", RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & "_" & frmPrincipal.frmRsm.sufijoApiladoHelicon & ".jpg") & vbCrLf & _
-                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds / 10)
+                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds \ 10)
                     If Not isResumen Then
                         resumenLB = New frmResumen.Apilados
                         resumenLB.lbApilado = PathEstadoRelativo
@@ -1017,7 +1030,7 @@ Public Class frmSubApilado
                         cfg.PathFotos & vbCrLf & _
                         RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg" & " " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg" & vbCrLf & _
                         msgApilado & vbCrLf & IIf(Not isResumen, RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & ".jpg", RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & "_" & frmPrincipal.frmRsm.sufijoApiladoCombineZP & ".jpg") & vbCrLf & _
-                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds / 10)
+                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds \ 10)
                     If Not isResumen Then
                         resumenLB = New frmResumen.Apilados
                         resumenLB.lbApilado = PathEstadoRelativo
@@ -1062,7 +1075,7 @@ Public Class frmSubApilado
                         cfg.PathFotos & vbCrLf & _
                         RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg" & " " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg" & vbCrLf & _
                         msgApilado & vbCrLf & IIf(Not isResumen, RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & ".jpg", RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & "_" & frmPrincipal.frmRsm.sufijoApiladoZerene & ".jpg") & vbCrLf & _
-                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds / 10)
+                        String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tsTotal.Hours, tsTotal.Minutes, tsTotal.Seconds, tsTotal.Milliseconds \ 10)
                     If Not isResumen Then
                         resumenLB = New frmResumen.Apilados
                         resumenLB.lbApilado = PathEstadoRelativo

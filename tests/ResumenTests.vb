@@ -44,11 +44,14 @@ Public Class ResumenTests
         Return CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2, r.Imagen.Image.Height \ 2).G
     End Function
 
+    ''' <summary>
+    ''' Selects the stack (none for -1) and releases the mouse on the list; an error box fails.
+    ''' </summary>
     Private Shared Sub Mostrar(ByVal r As frmResumen, ByVal indice As Integer)
         For Each item As ListViewItem In r.ListaApilados.Items
             item.Selected = (item.Index = indice)
         Next
-        Llamar(r, "ListaApilados_MouseUp", r.ListaApilados, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Assert.Equal(0, ResponderMensajes(DialogResult.OK, Sub() Llamar(r, "ListaApilados_MouseUp", r.ListaApilados, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))))
     End Sub
 
     <Fact>
@@ -67,12 +70,21 @@ Public Class ResumenTests
                       Assert.Equal("Apilado C", r.edResumen.Text)
                       Assert.EndsWith("Apilado_C000001.jpg", r.lbEstado.Text)
                       Assert.True(r.btFiltros.Enabled)
+                      ' Un clic en la lista sin nada seleccionado deja el apilado que se ve
+                      Mostrar(r, -1)
+                      Assert.Equal(2, r.numApilado)
+                      Assert.True(r.btFiltros.Enabled)
                       ' Un clic en una foto la muestra
                       r.ListaFotos.Items(2).Selected = True
                       Llamar(r, "ListaFotos_MouseUp", r.ListaFotos, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                       Assert.InRange(GrisCentro(r), 115, 125)
                       Assert.Equal(carpeta & "\Image_000003.jpg", r.nomFotoActual)
                       Assert.EndsWith("Image_000003.jpg", r.lbEstado.Text)
+                      ' Al cambiar el tamaño la vista se rehace y la anterior se libera
+                      Dim anterior As Image = r.Imagen.Image
+                      r.Width -= 40
+                      Assert.InRange(GrisCentro(r), 115, 125)
+                      Assert.Throws(Of ArgumentException)(Function() anterior.Width)
                   End Sub)
     End Sub
 
@@ -100,6 +112,11 @@ Public Class ResumenTests
                       Llamar(r, "Brillo_Scroll")
                       Assert.True(r.btBrilloContraste.Checked)
                       Assert.InRange(GrisCentro(r), 85, 95)
+                      ' Cada pasada libera la foto de la anterior
+                      Dim anterior As Image = r.ImagenOriginal.Image
+                      Llamar(r, "Brillo_Scroll")
+                      Assert.Throws(Of ArgumentException)(Function() anterior.Width)
+                      Assert.False(r.ImagenOriginal.IsDisposed)
                       Llamar(r, "btAplicar_Click")
                       Assert.Equal(50, r.colApilados(2).Brillo)
                       Assert.True(r.bAplicarFiltros)
@@ -115,6 +132,15 @@ Public Class ResumenTests
                       Dim centro As Color = CType(r.Imagen.Image, Bitmap).GetPixel(r.Imagen.Image.Width \ 2, r.Imagen.Image.Height \ 2)
                       Assert.InRange(CInt(centro.R), 55, 65)
                       Assert.InRange(CInt(centro.G), 55, 65)
+                      ' Solo enfocar, guardado en otro apilado: al volver a él se enfoca su foto
+                      Mostrar(r, 0)
+                      r.Enfocar.Value = 1
+                      Llamar(r, "Enfocar_MouseUp", r.Enfocar, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                      Llamar(r, "btAplicar_Click")
+                      Mostrar(r, 1)
+                      Mostrar(r, 0)
+                      Assert.True(r.btEnfocar.Checked)
+                      Assert.InRange(GrisCentro(r), 195, 205)
                   End Sub)
     End Sub
 
@@ -229,6 +255,29 @@ Public Class ResumenTests
     End Sub
 
     <Fact>
+    Public Sub SalirConImagenesInvertidasGuardaElApiladoGirado()
+        EnVentana(Sub()
+                      Dim carpeta As String = CarpetaNueva("resumen")
+                      Dim r As frmResumen = Resumen(carpeta)
+                      ' Tablero en la esquina de arriba a la izquierda
+                      EscribirFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 100, 100))
+                      frmPrincipal.cfg.InvertirImagenes = True
+                      Mostrar(r, 0)
+                      r.btFiltros.Checked = True
+                      r.Brillo.Value = -50
+                      Llamar(r, "Brillo_Scroll")
+                      Llamar(r, "btAplicar_Click")
+                      ResponderMensajes(DialogResult.Yes, Sub() Llamar(r, "btSalir_Click"))
+                      ' Girado 180 grados, como se ve: el tablero queda abajo a la derecha
+                      Using apilado As Bitmap = LeerFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"))
+                          Dim tonos = Function(x0 As Integer) Enumerable.Range(x0, 60).Select(Function(x) apilado.GetPixel(x, 250).G \ 40).Distinct().Count()
+                          Assert.True(tonos(320) > 1)
+                          Assert.Equal(1, tonos(20))
+                      End Using
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AnadirFotosAlResumen()
         EnVentana(Sub()
                       Dim carpeta As String = CarpetaNueva("resumen")
@@ -239,14 +288,19 @@ Public Class ResumenTests
                       Llamar(f, "btConectarCamara_Click")
                       Esperar(Function() f.TvCmb.Text <> "")
                       f.btFotografia.Checked = True
-                      f.listaGrados.SelectedIndex = 0
+                      f.listaGrados.SelectedIndex = 1
+                      f.edPasos.Text = "00000000"
+                      Dim pasos As New List(Of String)
+                      AddHandler f.edPasos.TextChanged, Sub() pasos.Add(f.edPasos.Text)
                       r.edAddFin.Value = 2
                       Llamar(r, "btAddFotos_Click")
                       Assert.Equal(6, r.ListaFotos.Items.Count)
                       Assert.Equal("Image_000006.jpg", r.ListaFotos.Items(5).Text)
                       Assert.True(File.Exists(Path.Combine(carpeta, "Image_000005.jpg")))
                       Assert.True(File.Exists(Path.Combine(carpeta, "Image_000006.jpg")))
-                      Assert.Equal(New String() {"0A", "0C"}, BytesMotor())
+                      ' Dos pasos por foto, contados uno a uno
+                      Assert.Equal(New String() {"0A", "0C", "05", "03"}, BytesMotor())
+                      Assert.Equal(New String() {"00000001", "00000002", "00000003", "00000004"}, pasos)
                       Assert.True(r.Visible)
                   End Sub)
     End Sub
