@@ -237,6 +237,9 @@ Public Class ResumenTests
                       Dim carpeta As String = CarpetaNueva("resumen")
                       Dim r As frmResumen = Resumen(carpeta)
                       Directory.CreateDirectory(Path.Combine(carpeta, "tmp"))
+                      ' Con imágenes invertidas; tablero en la esquina de arriba a la izquierda
+                      EscribirFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 100, 100))
+                      frmPrincipal.cfg.InvertirImagenes = True
                       Mostrar(r, 0)
                       r.btFiltros.Checked = True
                       r.Brillo.Value = -50
@@ -249,31 +252,12 @@ Public Class ResumenTests
                       Assert.False(Directory.Exists(Path.Combine(carpeta, "tmp")))
                       Using apilado As Bitmap = LeerFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"))
                           Assert.InRange(CInt(apilado.GetPixel(200, 150).G), 95, 105)
-                      End Using
-                      Assert.False(r.Visible)
-                  End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub SalirConImagenesInvertidasGuardaElApiladoGirado()
-        EnVentana(Sub()
-                      Dim carpeta As String = CarpetaNueva("resumen")
-                      Dim r As frmResumen = Resumen(carpeta)
-                      ' Tablero en la esquina de arriba a la izquierda
-                      EscribirFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"), 400, 300, 200, New Rectangle(0, 0, 100, 100))
-                      frmPrincipal.cfg.InvertirImagenes = True
-                      Mostrar(r, 0)
-                      r.btFiltros.Checked = True
-                      r.Brillo.Value = -50
-                      Llamar(r, "Brillo_Scroll")
-                      Llamar(r, "btAplicar_Click")
-                      ResponderMensajes(DialogResult.Yes, Sub() Llamar(r, "btSalir_Click"))
-                      ' Girado 180 grados, como se ve: el tablero queda abajo a la derecha
-                      Using apilado As Bitmap = LeerFoto(Path.Combine(carpeta, "Apilado_H000001.jpg"))
+                          ' Girado 180 grados, como se ve: el tablero queda abajo a la derecha
                           Dim tonos = Function(x0 As Integer) Enumerable.Range(x0, 60).Select(Function(x) apilado.GetPixel(x, 250).G \ 40).Distinct().Count()
                           Assert.True(tonos(320) > 1)
                           Assert.Equal(1, tonos(20))
                       End Using
+                      Assert.False(r.Visible)
                   End Sub)
     End Sub
 
