@@ -2,7 +2,7 @@
 ' Helicon Focus (HeliconFocus.exe), CombineZP (CombineZP.exe) y Zerene Stacker (arrancado por la
 ' línea de %APPDATA%\ZereneStacker\zerenstk.launchcmd). Esos programas son de Windows y aquí no
 ' se pueden tener. Este programa de consola acepta las tres líneas de órdenes que escriben
-' frmPrincipal.7.vb (btEnviar_Click), frmResumen.4.vb (btApilar_Click) y frmSubApilado.vb
+' frmPrincipal.Captura.vb (btEnviar_Click), frmResumen.Apilar.vb (btApilar_Click) y frmSubApilado.vb
 ' (SubApilado) y hace de verdad el trabajo: une los JPEG de la carpeta dada (por orden de nombre)
 ' en un solo JPEG, tomando cada píxel del fotograma más nítido en ese punto (mayor energía del
 ' laplaciano en una ventana pequeña), y lo guarda donde dice la línea de órdenes:
