@@ -1,13 +1,8 @@
 Option Explicit On
 
-Imports EOSDigital.API
-Imports EOSDigital.SDK
 Imports System.Drawing.Imaging
-Imports AForge.Imaging
-Imports AForge.Imaging.Filters
 Imports Microsoft.Win32
 Imports System.Xml.Serialization
-Imports Macrofotografia.Global_Def
 
 Partial Public Class frmPrincipal
     Inherits System.Windows.Forms.Form

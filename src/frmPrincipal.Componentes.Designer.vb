@@ -1,13 +1,4 @@
-Imports EDSDKLib.EDSDK
-Imports Macrofotografia.MotorPaso
-Imports Macrofotografia.Camara
 Imports System.ComponentModel
-Imports Macrofotografia.LuzMP
-Imports Macrofotografia.ListMPManager
-Imports Macrofotografia.Comun
-Imports Macrofotografia.UPManager
-Imports Macrofotografia.ImageCaptureMP
-Imports Macrofotografia.ImageStackerMP
 Imports System.Security.AccessControl
 Partial Public Class frmPrincipal
     Inherits System.Windows.Forms.Form

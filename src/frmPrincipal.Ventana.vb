@@ -395,7 +395,7 @@ Partial Public Class frmPrincipal
         End If
 
         Try
-            File.AppendAllText(Me.ficheroLog, DateTime.Now & "-> " & msg & vbCrLf)
+            File.AppendAllText(ficheroLog, DateTime.Now & "-> " & msg & vbCrLf)
         Catch ex As Exception
         End Try
 

@@ -1,8 +1,4 @@
-Imports Macrofotografia.clsBrilloContraste
-Imports Macrofotografia.clsVariasFuncionesUtiles
-Imports Macrofotografia.frmInicio
 Imports System.ComponentModel
-Imports Macrofotografia.clsUtiles
 Imports System.Drawing.Imaging
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
