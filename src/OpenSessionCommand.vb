@@ -30,8 +30,8 @@ Public Class OpenSessionCommand
             Dim cmdGet As GetPropertyCommand = New GetPropertyCommand(model, 65535)
             cmdGet.execute()
 
-            Dim cmgGd As GetPropertyDescCommand = New GetPropertyDescCommand(model, 65535)
-            cmgGd.execute()
+            Dim cmdGetDesc As GetPropertyDescCommand = New GetPropertyDescCommand(model, 65535)
+            cmdGetDesc.execute()
 
         Else
 

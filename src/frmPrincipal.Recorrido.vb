@@ -97,7 +97,7 @@ Partial Public Class frmPrincipal
     End Sub
 
     Public Sub visualizaDesplazamientos()
-        Dim DimdbRecorrido As Double = 0
+        Dim dbRecorrido As Double = 0
         ' Any failed conversion, such as a non-numeric frame count, is swallowed and leaves the
         ' previous figures and trackbar range in place.
         Try
@@ -110,11 +110,11 @@ Partial Public Class frmPrincipal
             If (Not frmConfiguracion.edRecorridoVarilla.Text = "" And Not frmConfiguracion.edDientesRueda.Text = "") And listaGrados.SelectedItem <> 0 Then
                 ' Travel per frame = rod travel / wheel teeth / 360 × degrees, e.g. 12 / 60 / 360
                 ' × 30 = 0.0166667.
-                DimdbRecorrido = ((Convert.ToDouble(frmConfiguracion.edRecorridoVarilla.Text) / Convert.ToDouble(frmConfiguracion.edDientesRueda.Text)) / 360.0 * listaGrados.SelectedItem)
-                edDesplazamiento.Text = Format(DimdbRecorrido, "##,##0.0000000")
+                dbRecorrido = ((Convert.ToDouble(frmConfiguracion.edRecorridoVarilla.Text) / Convert.ToDouble(frmConfiguracion.edDientesRueda.Text)) / 360.0 * listaGrados.SelectedItem)
+                edDesplazamiento.Text = Format(dbRecorrido, "##,##0.0000000")
                 lbDespMin.Text = edDesplazamiento.Text
                 ' Total travel = frames × travel per frame, e.g. 50 × 0.0166667 = 0.8333333.
-                edDesplazamientoTotal.Text = Format(Convert.ToInt32(edFotogramas.Text) * DimdbRecorrido, "##,##0.0000000")
+                edDesplazamientoTotal.Text = Format(Convert.ToInt32(edFotogramas.Text) * dbRecorrido, "##,##0.0000000")
                 lbDespMax.Text = edDesplazamientoTotal.Text
             End If
             ' Reached even when a setting is empty or no angle is chosen; then only the trackbar

@@ -145,7 +145,7 @@ Partial Public Class frmPrincipal
 
         lbTotal.Text = "0/" & edFotogramas.Text & " " & RM.GetString("String04")
 
-        Dim Log05 As String = "Lee la configuración:" & vbCrLf &
+        Dim LogConfiguracion As String = "Lee la configuración:" & vbCrLf &
             "PasosMotor: " & cfg.PasosMotor & vbCrLf &
             "PasosHusillo: " & cfg.PasosHusillo & vbCrLf &
             "DientesRueda: " & cfg.DientesRueda & vbCrLf &
@@ -175,7 +175,7 @@ Partial Public Class frmPrincipal
             "VentanaX: " & cfg.VentanaX & vbCrLf &
             "VentanaY: " & cfg.VentanaY
 
-        Log(Log05)
+        Log(LogConfiguracion)
         Log("Licencia correcta")
 
         btConectarCamara_Click(Me, New System.EventArgs())
