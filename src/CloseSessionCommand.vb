@@ -8,12 +8,12 @@ Public Class CloseSessionCommand
     ''' A failure to close is only sent to observers as errr, and execute still returns True.
     ''' </summary>
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
 
 
         err = EDSDK.EdsCloseSession(model.getCameraObject())
 
-        If err <> 0 Then model.notifyObservers(commandName.errr, err)
+        If err <> EDSDKTypes.EdsError.EDS_ERR_OK Then model.notifyObservers(commandName.errr, err)
 
         Return True
     End Function

@@ -15,7 +15,7 @@ Public Class GetPropertyCommand
     End Sub
 
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
         ' The lock is taken only on legacy cameras. Status command 1 is sent only if status
@@ -40,7 +40,7 @@ Public Class GetPropertyCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             'send error to model
             If (err And &HFFFF) = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY Then
                 model.notifyObservers(commandName.warn, err)

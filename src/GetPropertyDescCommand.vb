@@ -14,7 +14,7 @@ Public Class GetPropertyDescCommand
 
 
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
         ' As with property reads, legacy cameras are locked with status command 0 and unlocked
@@ -40,7 +40,7 @@ Public Class GetPropertyDescCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             'send error to model
             If (err And &HFFFF) = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY Then
                 model.notifyObservers(commandName.warn, err)

@@ -10,7 +10,7 @@ Public Class OpenSessionCommand
     ''' Always returns True. An err other than zero is sent to observers.
     ''' </summary>
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
 
@@ -73,7 +73,7 @@ Public Class OpenSessionCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             model.notifyObservers(commandName.errr, err)
         End If
 

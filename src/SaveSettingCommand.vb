@@ -11,7 +11,7 @@ Public Class SaveSettingCommand
     End Sub
 
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
 
@@ -40,7 +40,7 @@ Public Class SaveSettingCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             'send error to model
             If (err = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY) Then
                 model.notifyObservers(commandName.warn, err)

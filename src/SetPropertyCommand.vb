@@ -18,7 +18,7 @@ Public Class SetPropertyCommand
     End Sub
 
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
         ' On legacy cameras the write is wrapped in status command 0 and, only if that succeeded,
@@ -44,7 +44,7 @@ Public Class SetPropertyCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             'send error to model
             If (err = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY) Then
                 model.notifyObservers(commandName.warn, err)

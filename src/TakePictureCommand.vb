@@ -12,7 +12,7 @@ Public Class TakePictureCommand
     End Sub
 
     Public Overrides Function execute() As Boolean
-        Dim err = 0
+        Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
         'Suppression of the shutter button when the menu is displayed on the camera
@@ -60,7 +60,7 @@ Public Class TakePictureCommand
 
         End If
 
-        If (err <> 0) Then
+        If (err <> EDSDKTypes.EdsError.EDS_ERR_OK) Then
             'send error to model
             If (err = EDSDKTypes.EdsError.EDS_ERR_DEVICE_BUSY) Then
                 model.notifyObservers(commandName.warn, err)

@@ -167,15 +167,15 @@ Partial Class frmPrincipal
             End If
 
             If err = EDSDKErrors.EDS_ERR_OK Then
-                m_cmbTbl.Add(1024, AEModeCmb)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_AEMode, AEModeCmb)
                 m_cmbTbl.Add(1026, ISOSpeedCmb)
-                m_cmbTbl.Add(1029, AvCmb)
-                m_cmbTbl.Add(1030, TvCmb)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_Av, AvCmb)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_Tv, TvCmb)
                 m_cmbTbl.Add(1027, MeteringModeCmb)
                 m_cmbTbl.Add(1031, ExposureCompCmb)
-                m_cmbTbl.Add(256, ImageQualityCmb)
-                m_cmbTbl.Add(262, Balance)
-                m_cmbTbl.Add(263, Temperatura)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_ImageQuality, ImageQualityCmb)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_WhiteBalance, Balance)
+                m_cmbTbl.Add(EDSDKTypes.PropID.kEdsPropID_ColorTemperature, Temperatura)
 
                 edCamara.Text = deviceInfo.szDeviceDescription
 
@@ -257,15 +257,15 @@ Partial Class frmPrincipal
                 InfoTextBox.Text = RM.GetString("String36")
                 PausaMS(600)
                 'Recupero el % de carga de la bateria
-                Dim err As Integer = 0
+                Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
                 Dim property_datatype As EDSDKTypes.EdsDataType
                 property_datatype = EDSDKTypes.EdsDataType.kEdsDataType_Unknown
                 Dim datasize As Integer = 0
-                If err = 0 Then
+                If err = EDSDKTypes.EdsError.EDS_ERR_OK Then
                     err = EDSDK.EdsGetPropertySize(model.getCameraObject(), EDSDKTypes.EdsConstants.kEdsPropID_BatteryLevel, 0, property_datatype, datasize)
                 End If
                 PausaMS(100)
-                If err = 0 Then
+                If err = EDSDKTypes.EdsError.EDS_ERR_OK Then
                     If property_datatype = EDSDKTypes.EdsDataType.kEdsDataType_UInt32 Or property_datatype = EDSDKTypes.EdsDataType.kEdsDataType_Int32 Then
                         Dim buffer As IntPtr = Marshal.AllocHGlobal(datasize)
                         err = EDSDK.EdsGetPropertyData(model.getCameraObject(), EDSDKTypes.EdsConstants.kEdsPropID_BatteryLevel, 0, datasize, buffer)
@@ -321,11 +321,11 @@ Partial Class frmPrincipal
         End If
 
         Select Case msg
-            ' Messages 2 and 3 do nothing here, but because they are not 1 or 5 they still clear
-            ' InfoTextBox below.
-            Case 2
-            Case 3
-            Case 4
+            ' prog and strt do nothing here, but because they are not errr or warn they still
+            ' clear InfoTextBox below.
+            Case commandName.prog
+            Case commandName.strt
+            Case commandName.cplt
                 'Abro la foto
                 Dim NombreFoto As String = ""
                 If bFotoPrevia Then
@@ -371,29 +371,29 @@ Partial Class frmPrincipal
                     End If
                 End If
 
-            Case 6
+            Case commandName.updt
                 '# update property
                 Dim PropID As Integer = data
-                ' For message 6, data carries the property ID and the value is read from the
+                ' For updt, data carries the property ID and the value is read from the
                 ' model.
                 Dim newValue As Integer = model.getPropertyUInt32(PropID)
                 UpdateProperty(PropID, newValue)
 
-            Case 7
+            Case commandName.upls
                 '# update controls
                 Dim PropID As Integer = data
                 Dim newDesc As EDSDKTypes.EdsPropertyDesc = model.getPropertyDesc(PropID)
                 UpdatePropertyDesc(PropID, newDesc)
-            Case 5
+            Case commandName.warn
                 InfoTextBox.Text = RM.GetString("String44")
-            Case 1
+            Case commandName.errr
                 Dim mensaje As String = RM.GetString("String08") + " " + data.ToString
                 InfoTextBox.Text = mensaje
             Case Else
                 ' Nothing to do 
         End Select
         ' Dejo de poner el texto Info: xxxxx
-        If msg <> 1 And msg <> 5 Then
+        If msg <> commandName.errr And msg <> commandName.warn Then
             InfoTextBox.Text = ""
         End If
 
@@ -408,7 +408,7 @@ Partial Class frmPrincipal
             Dim PropertyArray As Hashtable = CameraProperty.g_PropList(propertyID)
 
             Select Case propertyID
-                Case 1024
+                Case EDSDKTypes.PropID.kEdsPropID_AEMode
                     '# update ComboBox AEMode
                     AEModeCmb.Text = PropertyArray(data)
                 Case 1026
@@ -417,22 +417,22 @@ Partial Class frmPrincipal
                 Case 1027
                     '# update ComboBox MeteringMode
                     MeteringModeCmb.Text = PropertyArray(data)
-                Case 1029
+                Case EDSDKTypes.PropID.kEdsPropID_Av
                     '# update ComboBox Av
                     AvCmb.Text = PropertyArray(data)
-                Case 1030
+                Case EDSDKTypes.PropID.kEdsPropID_Tv
                     '# update ComboBox TV
                     TvCmb.Text = PropertyArray(data)
                 Case 1031
                     '# update ComboBox ExposureComp
                     ExposureCompCmb.Text = PropertyArray(data)
-                Case 256
+                Case EDSDKTypes.PropID.kEdsPropID_ImageQuality
                     '# update ComboBox ImageQuality
                     ImageQualityCmb.Text = PropertyArray(data)
-                Case 262
+                Case EDSDKTypes.PropID.kEdsPropID_WhiteBalance
                     '# update ComboBox WB
                     Balance.Text = PropertyArray(data)
-                Case 263
+                Case EDSDKTypes.PropID.kEdsPropID_ColorTemperature
                     '# update ComboBox WB
                     Temperatura.Text = PropertyArray(data)
             End Select
@@ -510,19 +510,17 @@ Partial Class frmPrincipal
         ' holdArry(i). SelectionChangeCommitted fires only on a user choice, not when
         ' UpdateProperty sets Text, so camera updates are not sent back to the camera.
         value = CType(holdArry.Item(mycmb.SelectedIndex), Integer)
-        controller.actionPerformed("set", 1024, value)
+        controller.actionPerformed("set", EDSDKTypes.PropID.kEdsPropID_AEMode, value)
     End Sub
 
     Private Sub TvCmb_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TvCmb.SelectionChangeCommitted
         Dim mycmb As ComboBox = CType(sender, ComboBox)
         Dim value As Integer
-        Dim property_id As Integer
 
         Dim holdArry As ArrayList = CType(mycmb.Tag, ArrayList)
 
         value = CType(holdArry.Item(mycmb.SelectedIndex), Integer)
-        property_id = 1030
-        controller.actionPerformed("set", property_id, value)
+        controller.actionPerformed("set", EDSDKTypes.PropID.kEdsPropID_Tv, value)
     End Sub
 
     Private Sub AvCmb_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AvCmb.SelectionChangeCommitted
@@ -533,7 +531,7 @@ Partial Class frmPrincipal
 
         value = CType(holdArry.Item(mycmb.SelectedIndex), Integer)
 
-        controller.actionPerformed("set", 1029, value)
+        controller.actionPerformed("set", EDSDKTypes.PropID.kEdsPropID_Av, value)
     End Sub
 
     Private Sub ISOSpeedCmb_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ISOSpeedCmb.SelectionChangeCommitted
@@ -575,7 +573,7 @@ Partial Class frmPrincipal
         Dim holdArry As ArrayList = CType(mycmb.Tag, ArrayList)
 
         value = CType(holdArry.Item(mycmb.SelectedIndex), Integer)
-        controller.actionPerformed("set", 256, value)
+        controller.actionPerformed("set", EDSDKTypes.PropID.kEdsPropID_ImageQuality, value)
     End Sub
 
     Private Sub Balance_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Balance.SelectionChangeCommitted
@@ -585,7 +583,7 @@ Partial Class frmPrincipal
 
         value = CType(holdArry.Item(mycmb.SelectedIndex), Integer)
 
-        controller.actionPerformed("set", 262, value)
+        controller.actionPerformed("set", EDSDKTypes.PropID.kEdsPropID_WhiteBalance, value)
     End Sub
 
 #Region "LiveView"
