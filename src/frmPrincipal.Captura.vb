@@ -83,7 +83,7 @@ Partial Public Class frmPrincipal
                 ' cancel leaves the method before stacking and before the summary is shown.
                 LedVerde.Refresh() : System.Windows.Forms.Application.DoEvents()
                 ' Desplazamiento del foco
-                If cfg.EngineType = 4 Then
+                If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
                     StackShot_Move(pasosFot, 1)
                     edPasos.Text = Format(f * pasosFot, "00000000") : edPasos.Refresh()
                 Else

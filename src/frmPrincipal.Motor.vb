@@ -356,7 +356,7 @@ Partial Public Class frmPrincipal
 
         ' StackShot moves go out as one command and skip the stepping loop, so mIndice is left
         ' untouched. This path returns what StackShot_Move returns.
-        If cfg.EngineType = 4 Then
+        If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
             Return StackShot_Move(Pasos, Sentido)
         End If
 

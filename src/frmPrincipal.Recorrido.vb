@@ -198,7 +198,7 @@ Partial Public Class frmPrincipal
         If cfg.EngineType = 3 Then mVueltas = 2
         mPasos = edPasos.Text
         Try
-            If cfg.EngineType = 4 Then
+            If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
                 ' Type 4 moves the whole count in one call and then zeroes the counter.
                 StackShot_Move(mPasos, 2)
                 edPasos.Text = Format(0, "00000000")

@@ -503,7 +503,7 @@ Partial Public Class frmPrincipal
             End If
         End If
 
-        If cfg.EngineType = 4 Then
+        If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
             ' For type 4, D2XX bit mode &H20 (CBUS bit bang) is used; other types use asynchronous
             ' bit bang (&H1) on the four low pins.
             FT_Status = FT_SetBitMode(FT_Handle, &HFF, &H20)
@@ -545,7 +545,7 @@ Partial Public Class frmPrincipal
         End If
 
         ' Cerramos el motor USB
-        If cfg.EngineType = 4 Then FT_SetBitMode(FT_Handle, &HF0, &H20)
+        If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then FT_SetBitMode(FT_Handle, &HF0, &H20)
         FT_Status = FT_Close(FT_Handle)
 
         If Not (FT_Status = D2XX_TYPES.FT_OK) Then
