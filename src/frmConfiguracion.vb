@@ -70,7 +70,7 @@ Public Class frmConfiguracion
 
         edPathFotos.Text = frmPrincipal.cfg.PathFotos
         edNumFoto.Text = frmPrincipal.cfg.NumFoto
-        If frmPrincipal.cfg.LiveViewModo = 1 Then
+        If frmPrincipal.cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier Then
             rbLiveViewAuto.Checked = True
             rbLiveViewSemi.Checked = False
         Else

@@ -251,7 +251,7 @@ Partial Class frmPrincipal
 
                 ' Live view is offered only when cfg.LiveViewModo is 1. TakeBtn_Click and
                 ' btLiveView_CheckedChanged test the same value.
-                btLiveView.Enabled = cfg.LiveViewModo = 1
+                btLiveView.Enabled = cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier
 
                 '# update screen
                 InfoTextBox.Text = RM.GetString("String36")
@@ -290,7 +290,7 @@ Partial Class frmPrincipal
 
     Private Sub TakeBtn_Click(ByVal sender As System.Object, _
           ByVal e As System.EventArgs) Handles TakeBtn.Click
-        If cfg.LiveViewModo = 1 Then
+        If cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier Then
             'end LiveView
             If LiveViewRunning = True Then
                 ' Unchecking raises btLiveView_CheckedChanged, which restores the camera property
@@ -788,7 +788,7 @@ Partial Class frmPrincipal
     End Sub
     Private Sub btLiveView_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btLiveView.CheckedChanged
         ' The whole handler does nothing unless cfg.LiveViewModo is 1.
-        If cfg.LiveViewModo = 1 Then
+        If cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier Then
             If btLiveView.Checked Then
                 Dim res As UInteger = InicializaLV()
                 ' The preview thread starts only when both property writes in InicializaLV end

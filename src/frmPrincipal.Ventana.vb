@@ -59,7 +59,7 @@ Partial Public Class frmPrincipal
 
         frmConfiguracion.edPathFotos.Text = cfg.PathFotos
         frmConfiguracion.edNumFoto.Text = cfg.NumFoto.ToString
-        If cfg.LiveViewModo = 1 Then
+        If cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier Then
             frmConfiguracion.rbLiveViewAuto.Checked = True
             frmConfiguracion.rbLiveViewSemi.Checked = False
         Else
@@ -418,7 +418,7 @@ Partial Public Class frmPrincipal
         If isSDKLoaded Then
             ' Live view can be started by hand only in automatic mode, and only once the SDK is
             ' loaded.
-            btLiveView.Enabled = cfg.LiveViewModo = 1
+            btLiveView.Enabled = cfg.LiveViewModo = frmCompartido.LiveViewMode.Magnifier
         End If
 
     End Sub
