@@ -365,8 +365,8 @@ Partial Class frmPrincipal
 
                     numFotoPrevia = numFotoPrevia + 1
                     PresentaFotoAjustada(NombreFoto)
-                    ' The status label is left alone while Estado is 2.
-                    If Estado <> 2 Then
+                    ' The status label is left alone while Estado is Apilando.
+                    If Estado <> Macro.Apilando Then
                         lbEstado.Text = RM.GetString("String42") + " " + RM.GetString("String01") + Format(model.numFoto - 1, "000000") + ".jpg"
                     End If
                 End If

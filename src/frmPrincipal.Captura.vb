@@ -18,9 +18,9 @@ Partial Public Class frmPrincipal
             End If
 
             Dim tiempoExposicion As Integer = TiempoCamara(TvCmb.Text)
-            ' Estado marks the capture phase. The Finally block puts it back to 0 on every exit,
-            ' including each Exit Sub and each exception.
-            Estado = 1
+            ' Estado marks the capture phase. The Finally block puts it back to Esperando on every
+            ' exit, including each Exit Sub and each exception.
+            Estado = Macro.Procesando
             GC.Collect()
             GC.WaitForPendingFinalizers()
             '---------------------------------------------------------------------------------
@@ -175,7 +175,7 @@ Partial Public Class frmPrincipal
                     ' Copio fotografías a temporal
                     lbEstado.Text = RM.GetString("String12") & " " & RM.GetString("String01") & Format(numImagenIni, "000000") & ".jpg " & RM.GetString("String13") & " " & RM.GetString("String01") & Format(numImagenFin, "000000") & ".jpg"
                     lbEstado.Refresh() : System.Windows.Forms.Application.DoEvents()
-                    Estado = 2
+                    Estado = Macro.Apilando
 
 
                     ' Directorio temporal 
@@ -753,7 +753,7 @@ Partial Public Class frmPrincipal
             MessageBox.Show(RM.GetString("String08") & " " & ex.Message & ". " & ex.ToString)
             Exit Sub
         Finally
-            Estado = 0
+            Estado = Macro.Esperando
         End Try
     End Sub
 
