@@ -84,7 +84,7 @@ Partial Public Class frmPrincipal
                 LedVerde.Refresh() : System.Windows.Forms.Application.DoEvents()
                 ' Desplazamiento del foco
                 If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
-                    StackShot_Move(pasosFot, 1)
+                    StackShot_Move(pasosFot, movAvanza)
                     edPasos.Text = Format(f * pasosFot, "00000000") : edPasos.Refresh()
                 Else
                     For p As Integer = 1 To pasosFot

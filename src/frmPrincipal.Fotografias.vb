@@ -250,9 +250,10 @@ Partial Public Class frmPrincipal
                 ' Si se pulsa cancelar, salimos del bucle
                 If mCancelar Then
                     verAddFotografias.Visible = False
-                    ' Returns 2 on cancel or error and 1 on completion. Returning from inside Try
-                    ' still runs Finally, which hides the panel and puts Estado back to Esperando.
-                    Return 2
+                    ' Returns NOTOK on cancel or error and OK on completion. Returning from inside
+                    ' Try still runs Finally, which hides the panel and puts Estado back to
+                    ' Esperando.
+                    Return NOTOK
                 End If
 
                 ' Muestra el numero de foto en curso
@@ -267,7 +268,7 @@ Partial Public Class frmPrincipal
                     ' the run before the next shot or motor step.
                     If mCancelar Then
                         verAddFotografias.Visible = False
-                        Return 2
+                        Return NOTOK
                     End If
 
                     ' Dispara la camara
@@ -289,7 +290,7 @@ Partial Public Class frmPrincipal
                     ' Si se paso el valor de exposicion > 1 hay que parar igual
                     If mCancelar Then
                         verAddFotografias.Visible = False
-                        Return 2
+                        Return NOTOK
                     End If
 
                 End If
@@ -306,7 +307,7 @@ Partial Public Class frmPrincipal
                 If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
                     ' In this mode the whole move for one frame is one call, so cancel is only
                     ' seen between frames.
-                    Call StackShot_Move(pasosImg, 1)
+                    Call StackShot_Move(pasosImg, movAvanza)
 
                     edPasos.Text = Format(cFotosTotales + cFotoActual * pasosImg, "00000000")
                     edPasos.Refresh()
@@ -316,7 +317,7 @@ Partial Public Class frmPrincipal
 
                         If mCancelar Then
                             verAddFotografias.Visible = False
-                            Return 2
+                            Return NOTOK
                         End If
 
                         If cfg.EngineType = frmCompartido.StackShotModel.Canon_TC80N3_controller Then
@@ -374,13 +375,13 @@ Partial Public Class frmPrincipal
 
         Catch ex As Exception
             MessageBox.Show(RM.GetString("String08") & " " & ex.Message & ". " & ex.ToString())
-            Return 2
+            Return NOTOK
         Finally
             verAddFotografias.Visible = False
             Estado = Macro.Esperando
 
         End Try
-        Return 1
+        Return OK
     End Function
 
 

@@ -30,7 +30,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP05Ant = UP05.Value 'Actualiza la posición del UP
             ' The preview shot is requested only after a successful move, 250 ms after it returns.
             PausaMS(250)
@@ -69,7 +69,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP10Ant = UP10.Value    'Actualiza la posición del UP
             PausaMS(250)
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -106,7 +106,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP20Ant = UP20.Value    'Actualiza la posición del UP
             PausaMS(250)
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -143,7 +143,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP50Ant = UP50.Value    'Actualiza la posición del UP
             PausaMS(250)
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -180,7 +180,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP100Ant = UP100.Value    'Actualiza la posición del UP
             PausaMS(250)
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -217,7 +217,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             UP200Ant = UP200.Value    'Actualiza la posición del UP
             PausaMS(250)
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -253,7 +253,7 @@ Partial Public Class frmPrincipal
         End If
 
         result = CalculaPosicionActual()
-        If result = 1 Then
+        If result = OK Then
             PausaMS(250)
             UP500Ant = UP500.Value   'Actualiza la posición del UP
             If cfg.LiveViewModo = 2 And Not LiveViewRunning Then
@@ -276,14 +276,14 @@ Partial Public Class frmPrincipal
 
     ''' <summary>
     ''' Refreshes the labels, then sends the motor the difference between the control sum and
-    ''' dbPosAnt. Returns the result of MoverMotor, or 1 when nothing moves.
+    ''' dbPosAnt. Returns the result of MoverMotor, or OK when nothing moves.
     ''' </summary>
     Private Function CalculaPosicionActual()
         Dim PasoRad As Double = 0
         Dim PasoPos As Double = 0
         Dim PasoNeg As Double = 0
         Dim PosicionActual As Double
-        Dim result As Integer = 1
+        Dim result As Integer = OK
 
         ' Scale from steps to displayed units. Example: PasosHusillo 400, DientesRueda 20 and a
         ' first listaGrados item of 1.8 give 400 / 20 / 360 * 1.8 = 0.1 per step. An empty
@@ -308,20 +308,20 @@ Partial Public Class frmPrincipal
         End If
 
         ' While Busy only the labels are refreshed; no steps are sent and dbPosAnt stays as it is.
-        If Busy Then Return 1          'si no existe arduino salte esta parte
+        If Busy Then Return OK          'si no existe arduino salte esta parte
 
         PosicionActual = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
         ' Direction comes from comparing the sum with dbPosAnt, not from which control changed.
-        ' Equal positions send nothing and keep result at 1.
+        ' Equal positions send nothing and keep result at OK.
         If PosicionActual < dbPosAnt Then
-            result = MoverMotor(dbPosAnt - PosicionActual, 2)
+            result = MoverMotor(dbPosAnt - PosicionActual, movRetrocede)
 
         ElseIf PosicionActual > dbPosAnt Then
-            result = MoverMotor(PosicionActual - dbPosAnt, 1)
+            result = MoverMotor(PosicionActual - dbPosAnt, movAvanza)
         End If
         ' dbPosAnt changes only after a successful move, so after a failure the next call measures
         ' from the last position actually reached.
-        If result = 1 Then dbPosAnt = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
+        If result = OK Then dbPosAnt = UP01.Value * (-1) - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
 
 
         CalculaPosicionActual = result
@@ -329,7 +329,7 @@ Partial Public Class frmPrincipal
     End Function
 
     ''' <summary>
-    ''' Moves Pasos steps in direction Sentido. Returns 1 on success, or 2 when a write throws.
+    ''' Moves Pasos steps in direction Sentido. Returns OK on success, or NOTOK when a write throws.
     ''' </summary>
     Private Function MoverMotor(ByVal Pasos As Integer, ByVal Sentido As Integer)
         Dim Numpasos As Integer
@@ -345,9 +345,9 @@ Partial Public Class frmPrincipal
         Dim I As Integer
 
         If Not USBOpen Then
-            ' A return of 2 from abrirUSB closes the form, and End stops the process at once, so
+            ' A return of NOTOK from abrirUSB closes the form, and End stops the process at once, so
             ' the caller never gets a result.
-            If abrirUSB() = 2 Then
+            If abrirUSB() = NOTOK Then
                 Me.Close()
                 End
             End If
@@ -367,7 +367,7 @@ Partial Public Class frmPrincipal
             ' Secuencia2p1.
             If cfg.EngineType = 3 Then Numpasos = 2                    'Si es S9 solo hay 2 secuencias de pasos
             ' Disabling the controls keeps the user from changing them while Application.DoEvents
-            ' pumps messages during the move. Finally re-enables them even when Catch returns 2.
+            ' pumps messages during the move. Finally re-enables them even when Catch returns NOTOK.
             Me.UP01.Enabled = False
             Me.UP05.Enabled = False
             Me.UP10.Enabled = False
@@ -382,10 +382,10 @@ Partial Public Class frmPrincipal
             Application.DoEvents()
 
             ' mIndice is a field, so the coil phase carries over between calls and each move
-            ' resumes from the pattern the motor was left in. It runs 1..Numpasos: Sentido 2
-            ' counts down and wraps to Numpasos, any other value counts up and wraps to 1.
+            ' resumes from the pattern the motor was left in. It runs 1..Numpasos: movRetrocede
+            ' counts down and wraps to Numpasos, any other direction counts up and wraps to 1.
             For I = 1 To Pasos
-                If Sentido = 2 Then
+                If Sentido = movRetrocede Then
                     mIndice -= 1
                     If mIndice <= 0 Then
                         mIndice = Numpasos
@@ -410,7 +410,7 @@ Partial Public Class frmPrincipal
                 ElseIf cfg.EngineType = 2 Then                      'StackShot-UP con motor de 6 pasos
                     Call outUSBDirecto(Secuencia1p1(mIndice - 1))
                 ElseIf cfg.EngineType = 3 Then                      'Lumixshot con S9 (Todo se realiza a través de un pin en el puerto serie)
-                    If Sentido = 2 Then
+                    If Sentido = movRetrocede Then
                         Call outUSBDirecto(Secuencia1p2(mIndice - 1))
                         Call outUSBDirecto(8)
 
@@ -425,7 +425,7 @@ Partial Public Class frmPrincipal
 
         Catch ex As Exception
             MessageBox.Show(RM.GetString("String08") & " " & ex.Message & ". " & ex.ToString)
-            Return 2
+            Return NOTOK
 
         Finally
             Me.UP01.Enabled = True
@@ -444,7 +444,7 @@ Partial Public Class frmPrincipal
         End Try
 
 
-        Return 1
+        Return OK
     End Function
 
     Private Sub outUSB(ByVal valor As Short)
@@ -452,7 +452,7 @@ Partial Public Class frmPrincipal
         Dim BytesEscritos As Integer
 
         If Not USBOpen Then
-            If abrirUSB() = 2 Then
+            If abrirUSB() = NOTOK Then
                 Me.Close()
                 End
             End If
@@ -471,7 +471,7 @@ Partial Public Class frmPrincipal
         Dim BytesEscritos As Integer
 
         If Not USBOpen Then
-            If abrirUSB() = 2 Then
+            If abrirUSB() = NOTOK Then
                 Me.Close()
                 End
             End If
@@ -486,7 +486,7 @@ Partial Public Class frmPrincipal
     End Sub
 
     ''' <summary>
-    ''' Sends one 13-byte move command; returns 2 when an exception is thrown or the write stays
+    ''' Sends one 13-byte move command; returns NOTOK when an exception is thrown or the write stays
     ''' short after one retry.
     ''' </summary>
     Private Function StackShot_Move(ByVal Pasos As Integer, ByVal Sentido As Integer)
@@ -498,7 +498,7 @@ Partial Public Class frmPrincipal
 
         Try
             If Not USBOpen Then
-                If abrirUSB() = 2 Then
+                If abrirUSB() = NOTOK Then
                     Me.Close()
                     End
                 End If
@@ -532,7 +532,7 @@ Partial Public Class frmPrincipal
             bytes(2) = &H0      '<Command_Data_Length(1)> = 0 
             bytes(3) = &H1      '<Numbytes(1)>1
             bytes(4) = &H7      '<Motor(1)>7
-            ' Sentido 1 gives 0 and Sentido 2 gives 1.
+            ' movAvanza gives 0 and movRetrocede gives 1.
             bytes(5) = Sentido - 1   '<Direction(1)>0 = forward; 1 = backward
             bytes(6) = &H2      '<Rate(1)>Traverse rate 1 to 5 (0x01 to 0x05)
             bytes(7) = &H1      '<Delay_type(1)>: 0=dont use; 1=number of increments (Direction value not used) 
@@ -550,7 +550,7 @@ Partial Public Class frmPrincipal
             Call FT_Write_Bytes(FT_Handle, bytes(0), totalbytes, BytesEscritos)
 
             ' One retry after reopening the device and a 200 ms pause. A second short write shows
-            ' a message and returns 2, as the rail did not move.
+            ' a message and returns NOTOK, as the rail did not move.
             If totalbytes <> BytesEscritos Then
                 MessageBox.Show(RM.GetString("String09"))
                 Call cerrarUSB()
@@ -559,7 +559,7 @@ Partial Public Class frmPrincipal
                 Call FT_Write_Bytes(FT_Handle, bytes(0), totalbytes, BytesEscritos)
                 If totalbytes <> BytesEscritos Then
                     MessageBox.Show(RM.GetString("String10"))
-                    Return 2
+                    Return NOTOK
                 End If
 
             End If
@@ -568,7 +568,7 @@ Partial Public Class frmPrincipal
 
         Catch ex As Exception
             MessageBox.Show(RM.GetString("String08") & " " & ex.Message & ". " & ex.ToString)
-            Return 2
+            Return NOTOK
 
         Finally
             Me.UP01.Enabled = True
@@ -585,7 +585,7 @@ Partial Public Class frmPrincipal
             Application.DoEvents()
         End Try
 
-        Return 1
+        Return OK
 
     End Function
 

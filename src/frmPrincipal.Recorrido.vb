@@ -15,20 +15,20 @@ Partial Public Class frmPrincipal
     '  Control de la pestaña "captura" 
     '  ========================================================================
     Private Sub btIrIni_Click(sender As System.Object, e As System.EventArgs) Handles btIrIni.Click
-        Dim returnMsg As Integer = 1, TotalImp As Double = 0
+        Dim returnMsg As Integer = OK, TotalImp As Double = 0
         ' A second click returns at once until this one finishes.
         If Busy Then Return Else Busy = True
         ' Current position as the negated sum of the spin boxes; the stored start and end
         ' positions are compared against this.
         TotalImp = -UP01.Value - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
         If dbPosIni < TotalImp Then
-            returnMsg = MoverMotor((dbPosAnt - dbPosIni), 2)
+            returnMsg = MoverMotor((dbPosAnt - dbPosIni), movRetrocede)
         ElseIf dbPosIni > TotalImp Then
-            returnMsg = MoverMotor((dbPosIni - TotalImp), 1)
+            returnMsg = MoverMotor((dbPosIni - TotalImp), movAvanza)
         End If
-        ' Also true when no move was needed, because returnMsg starts at 1; the spin boxes and
+        ' Also true when no move was needed, because returnMsg starts at OK; the spin boxes and
         ' dbPosAnt are updated only in this case.
-        If returnMsg = 1 Then
+        If returnMsg = OK Then
             UP01.Value = UP01Ini
             UP05.Value = UP05Ini
             UP10.Value = UP10Ini
@@ -44,15 +44,15 @@ Partial Public Class frmPrincipal
     End Sub
 
     Private Sub btIrFin_Click(sender As System.Object, e As System.EventArgs) Handles btIrFin.Click
-        Dim returnMsg As Integer = 1, TotalImp As Double = 0
+        Dim returnMsg As Integer = OK, TotalImp As Double = 0
         If Busy Then Return Else Busy = True
         TotalImp = -UP01.Value - UP05.Value - UP10.Value - UP20.Value - UP50.Value - UP100.Value - UP200.Value - UP500.Value
         If dbPosFin < TotalImp Then
-            returnMsg = MoverMotor((dbPosAnt - dbPosFin), 2)
+            returnMsg = MoverMotor((dbPosAnt - dbPosFin), movRetrocede)
         ElseIf dbPosFin > TotalImp Then
-            returnMsg = MoverMotor((dbPosFin - TotalImp), 1)
+            returnMsg = MoverMotor((dbPosFin - TotalImp), movAvanza)
         End If
-        If returnMsg = 1 Then
+        If returnMsg = OK Then
             UP01.Value = UP01Fin
             UP05.Value = UP05Fin
             UP10.Value = UP10Fin
@@ -200,7 +200,7 @@ Partial Public Class frmPrincipal
         Try
             If cfg.EngineType = frmCompartido.StackShotModel.StackShot Then
                 ' Type 4 moves the whole count in one call and then zeroes the counter.
-                StackShot_Move(mPasos, 2)
+                StackShot_Move(mPasos, movRetrocede)
                 edPasos.Text = Format(0, "00000000")
                 edPasos.Refresh()
             Else

@@ -462,8 +462,8 @@ Partial Public Class frmPrincipal
 #Region "Motor USB"
 
     ''' <summary>
-    ''' Returns 1 on success and 2 on any failure. No return type is declared, so the result is an
-    ''' Object.
+    ''' Returns OK on success and NOTOK on any failure. No return type is declared, so the result
+    ''' is an Object.
     ''' </summary>
     Private Function abrirUSB()
 
@@ -473,7 +473,7 @@ Partial Public Class frmPrincipal
         ' Determinamos el número de dispositivos conectados
         FT_Status = FT_GetNumberOfDevices(ftdiDeviceCount, strDeviceName, &H80000000)
         If (Not FT_Status = D2XX_TYPES.FT_OK) Then
-            Return 2
+            Return NOTOK
         End If
 
         ' Si no hay ningún dispositivo conectado lo avisamos y sale del programa
@@ -498,7 +498,7 @@ Partial Public Class frmPrincipal
 
                 If Not (FT_Status = D2XX_TYPES.FT_OK) Then
                     MsgBox(RM.GetString("String07"))
-                    Return 2
+                    Return NOTOK
                 End If
             End If
         End If
@@ -509,19 +509,19 @@ Partial Public Class frmPrincipal
             FT_Status = FT_SetBitMode(FT_Handle, &HFF, &H20)
             FT_Status = FT_SetBaudRate(FT_Handle, 38400)
             If Not (FT_Status = D2XX_TYPES.FT_OK) Then
-                Return 2
+                Return NOTOK
             End If
         Else
             'Set Asynchronous bit bang mode
             FT_Status = FT_SetBitMode(FT_Handle, &HF, &H1)
             If Not FT_Status = D2XX_TYPES.FT_OK Then
-                Return 2
+                Return NOTOK
             End If
 
             FT_Status = FT_SetBaudRate(FT_Handle, 38400)
 
             If Not (FT_Status = D2XX_TYPES.FT_OK) Then
-                Return 2
+                Return NOTOK
             End If
         End If
 
@@ -529,13 +529,13 @@ Partial Public Class frmPrincipal
         If Not (Res = "Licencia correcta") Then
             frmLic.ShowDialog()
             Me.Close()
-            Return 2
+            Return NOTOK
         End If
 
         ' cerrarUSB does nothing unless this flag is set.
         USBOpen = True
 
-        Return 1
+        Return OK
     End Function
 
     Private Sub cerrarUSB()
@@ -577,9 +577,9 @@ Partial Public Class frmPrincipal
             btSetFin.Enabled = False
         End If
 
-        ' The move is kept only when CalculaPosicionActual returns 1. UP01Ant records the accepted
+        ' The move is kept only when CalculaPosicionActual returns OK. UP01Ant records the accepted
         ' value so a later refusal can restore it.
-        If CalculaPosicionActual() = 1 Then
+        If CalculaPosicionActual() = OK Then
             UP01Ant = CInt(UP01.Value)
             PausaMS(250)
             ' A preview shot is taken only in semi mode (2) with live view stopped. bFotoPrevia is
