@@ -6,8 +6,8 @@ Public Class CameraModelLegacy
     End Sub
 
     ''' <summary>
-    ''' Commands check this flag and, when it is True, wrap their camera call between status command
-    ''' 0 and status command 1.
+    ''' Commands check this flag and, when it is True, wrap their camera call between the UI lock
+    ''' and the UI unlock.
     ''' </summary>
     Public Overrides Function isLegacy() As Boolean
         Return True

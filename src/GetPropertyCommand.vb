@@ -18,10 +18,10 @@ Public Class GetPropertyCommand
         Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
-        ' The lock is taken only on legacy cameras. Status command 1 is sent only if status
-        ' command 0 succeeded.
+        ' The lock is taken only on legacy cameras. The UI unlock is sent only if the UI lock
+        ' succeeded.
         If (model.isLegacy()) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UILock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
                 needRelease = True
             End If
@@ -35,7 +35,7 @@ Public Class GetPropertyCommand
 
         If (needRelease) Then
             ' The unlock result is kept only when the camera call itself succeeded.
-            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UIUnLock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If

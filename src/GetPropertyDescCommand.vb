@@ -17,10 +17,10 @@ Public Class GetPropertyDescCommand
         Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
-        ' As with property reads, legacy cameras are locked with status command 0 and unlocked
-        ' with 1 only if the lock succeeded.
+        ' As with property reads, legacy cameras are locked with the UI lock and unlocked only
+        ' if the lock succeeded.
         If (model.isLegacy()) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UILock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
                 needRelease = True
             End If
@@ -35,7 +35,7 @@ Public Class GetPropertyDescCommand
 
         If (needRelease) Then
             ' The unlock result is kept only when the camera call itself succeeded.
-            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UIUnLock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If

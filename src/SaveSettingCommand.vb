@@ -15,10 +15,10 @@ Public Class SaveSettingCommand
         Dim needRelease As Boolean = False
 
 
-        ' On legacy cameras the write is wrapped in status command 0 and, only if that succeeded,
-        ' status command 1.
+        ' On legacy cameras the write is wrapped in the UI lock and, only if that succeeded, the
+        ' UI unlock.
         If (model.isLegacy()) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UILock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
                 needRelease = True
             End If
@@ -26,16 +26,12 @@ Public Class SaveSettingCommand
 
         'Set where pictures are saved.
         If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
-            Dim ptrSaveTo As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Runtime.InteropServices.Marshal.SizeOf(saveTo))
-            Runtime.InteropServices.Marshal.StructureToPtr(saveTo, ptrSaveTo, False)
             err = EDSDK.EdsSetPropertyData(model.getCameraObject(), EDSDKTypes.PropID.kEdsPropID_SaveTo, 0, Runtime.InteropServices.Marshal.SizeOf(saveTo), saveTo)
-
-            Runtime.InteropServices.Marshal.FreeHGlobal(ptrSaveTo)
         End If
 
         If (needRelease) Then
             ' The unlock result is kept only when the camera call itself succeeded.
-            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UIUnLock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If

@@ -21,10 +21,10 @@ Public Class SetPropertyCommand
         Dim err As Integer = EDSDKTypes.EdsError.EDS_ERR_OK
         Dim needRelease As Boolean = False
 
-        ' On legacy cameras the write is wrapped in status command 0 and, only if that succeeded,
-        ' status command 1.
+        ' On legacy cameras the write is wrapped in the UI lock and, only if that succeeded, the
+        ' UI unlock.
         If (model.isLegacy()) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UILock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
                 needRelease = True
             End If
@@ -39,7 +39,7 @@ Public Class SetPropertyCommand
 
         If (needRelease) Then
             ' The unlock result is kept only when the camera call itself succeeded.
-            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UIUnLock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If

@@ -20,7 +20,7 @@ Public Class TakePictureCommand
         'Until the printing of the menu is erased
 
         If (model.isLegacy()) Then
-            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, 0, 0)
+            err = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UILock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then
                 needRelease = True
             End If
@@ -55,7 +55,7 @@ Public Class TakePictureCommand
 
         If (needRelease) Then
             ' The unlock result is kept only when the camera call itself succeeded.
-            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, 1, 0)
+            Dim errUnlock As Integer = EDSDK.EdsSendStatusCommand(model.getCameraObject, EDSDKTypes.EdsCameraStatusCommand.kEdsCameraStatusCommand_UIUnLock, 0)
             If (err = EDSDKTypes.EdsError.EDS_ERR_OK) Then err = errUnlock
 
         End If
