@@ -537,7 +537,7 @@ Public Class frmSubApilado
                         ' pumps nothing meanwhile, so a Cancel click made during the run is
                         ' handled only after this line returns.
                         Shell(Comando, AppWinStyle.MinimizedNoFocus, True)
-                        Img = 1
+                        Img = ProgramaApilado.Helicon
                         If bCancelar Then
                             Me.Hide()
                             Exit Sub
@@ -569,7 +569,7 @@ Public Class frmSubApilado
                             Exit Sub
                         End If
                         Shell(Comando, AppWinStyle.MinimizedNoFocus, True)
-                        Img = 2
+                        Img = ProgramaApilado.CombineZP
                         If bCancelar Then
                             Me.Hide()
                             Exit Sub
@@ -677,7 +677,7 @@ Public Class frmSubApilado
 
                         FicheroSalida = cfg.PathFotos & "\" & "SubStack" & Format(numImagenIni, "000000") & "_" & Format(Grupo, "000000") & ".jpg"
                         msgApilado = RM.GetString("String21") & " " & frmConfiguracion.edZereneMetodo.Text
-                        Img = 3
+                        Img = ProgramaApilado.Zerene
                         If bCancelar Then
                             Me.Hide()
                             Exit Sub
@@ -720,12 +720,12 @@ Public Class frmSubApilado
             ' With one group, that sub-stack already covers the whole range, so it is copied to
             ' the final name instead of being stacked again.
             If Grupo = 1 Then
-                ' Img records which program produced the sub-stacks: 1 Helicon, 2 CombineZP, 3
-                ' Zerene. The final file letter and program follow this value, and edApilado.Text
+                ' Img records which program produced the sub-stacks, as a ProgramaApilado value.
+                ' The final file letter and program follow this value, and edApilado.Text
                 ' only picks the method inside it. That holds because Load fills both combo boxes
                 ' from the same program.
                 Select Case Img
-                    Case 1
+                    Case ProgramaApilado.Helicon
                         ' Helicon
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & ".jpg"
@@ -733,7 +733,7 @@ Public Class frmSubApilado
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & "_" & frmPrincipal.frmRsm.sufijoApiladoHelicon & ".jpg"
                         End If
                         msgApilado = RM.GetString("String17") & " " & RM.GetString("String185")
-                    Case 2
+                    Case ProgramaApilado.CombineZP
                         ' CombineZP
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & ".jpg"
@@ -741,7 +741,7 @@ Public Class frmSubApilado
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & "_" & frmPrincipal.frmRsm.sufijoApiladoCombineZP & ".jpg"
                         End If
                         msgApilado = RM.GetString("String20") & " " & RM.GetString("String185")
-                    Case 3
+                    Case ProgramaApilado.Zerene
                         ' Zerene
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & ".jpg"
@@ -782,7 +782,7 @@ Public Class frmSubApilado
                 GC.WaitForPendingFinalizers()
 
                 Select Case Img
-                    Case 1
+                    Case ProgramaApilado.Helicon
                         Comando = ""
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "H" & Format(numImagenIni, "000000") & ".jpg"
@@ -809,7 +809,7 @@ Public Class frmSubApilado
                             Me.Hide()
                             Exit Sub
                         End If
-                    Case 2
+                    Case ProgramaApilado.CombineZP
                         Comando = ""
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "C" & Format(numImagenIni, "000000") & ".jpg"
@@ -842,7 +842,7 @@ Public Class frmSubApilado
                             Me.Hide()
                             Exit Sub
                         End If
-                    Case 3
+                    Case ProgramaApilado.Zerene
                         If Not isResumen Then
                             FicheroSalida = cfg.PathFotos & "\" & RM.GetString("String02") & "Z" & Format(numImagenIni, "000000") & ".jpg"
                         Else
@@ -971,7 +971,7 @@ Public Class frmSubApilado
             ' the other.
             PathEstadoRelativo = "" & RM.GetString("String23") & " " & vbCrLf & "" & RM.GetString("String24") & " " & vbCrLf & "" & RM.GetString("String25") & " " & vbCrLf & "" & RM.GetString("String26") & " " & vbCrLf & "" & RM.GetString("String27") & " " & vbCrLf & "" & RM.GetString("String28") & " " & vbCrLf & "" & RM.GetString("String29") & " " & vbCrLf & "" & RM.GetString("String30") & " "
             Select Case Img
-                Case 1
+                Case ProgramaApilado.Helicon
                     pathEstado = _
                         LongitudAtt & vbCrLf & _
                         frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & _
@@ -1022,7 +1022,7 @@ Public Class frmSubApilado
                         ' just written, and the next one gets a new name.
                         frmPrincipal.frmRsm.sufijoApiladoHelicon = frmPrincipal.frmRsm.sufijoApiladoHelicon + 1
                     End If
-                Case 2
+                Case ProgramaApilado.CombineZP
                     pathEstado = _
                         LongitudAtt & vbCrLf & _
                         frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & _
@@ -1067,7 +1067,7 @@ Public Class frmSubApilado
                         Application.DoEvents()
                         frmPrincipal.frmRsm.sufijoApiladoCombineZP = frmPrincipal.frmRsm.sufijoApiladoCombineZP + 1
                     End If
-                Case 3
+                Case ProgramaApilado.Zerene
                     pathEstado = _
                         LongitudAtt & vbCrLf & _
                         frmPrincipal.edDesplazamiento.Text & " mm" & vbCrLf & _
