@@ -3,9 +3,6 @@ Imports System.Drawing.Drawing2D
 Partial Public Class frmResumen
     Inherits System.Windows.Forms.Form
 
-    'Recorte
-    'log
-
     ''' <summary>
     ''' Holds the settings of one stacking job: filter values, crop, output size and the sub-stack
     ''' flags for each program.
